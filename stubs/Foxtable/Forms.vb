@@ -1,0 +1,173 @@
+' Stand-in for the Foxtable host's windows: the main window (ribbon over a grid of the main table),
+' the project's forms built plainly from their definition, and the grids that show a Table.
+Imports System.Data
+Imports System.Drawing
+Imports Foxtable.Generic
+Imports SD = System.Data
+Imports WF = System.Windows.Forms
+
+Namespace Foxtable
+
+    Public Class MainWindow
+        Inherits WF.Form
+        Public ReadOnly Grid As Grid
+        Public ReadOnly Ribbon As New TabControl() With {.Dock = DockStyle.Top, .Height = 90}
+
+        Friend Sub New(definition As XElement, mainTable As Table)
+            Text = "Foxtable - " & Program.ProjectPath
+            Size = New Size(1000, 650)
+            Grid = New Grid(Nothing) With {.Dock = DockStyle.Fill, .Table = mainTable}
+            Controls.Add(Grid)
+            Controls.Add(Ribbon)
+            For Each tabDef In definition.<Ribbon>.<Tab>
+                Dim page As New TabPage(tabDef.@Text)
+                Dim panel As New FlowLayoutPanel() With {.Dock = DockStyle.Fill}
+                For Each b In tabDef.<Button>
+                    Dim def = b
+                    Dim button As New WF.Button() With {.Text = def.@Text, .AutoSize = True}
+                    AddHandler button.Click, Sub() Program.Fire(def, "Click", New RibbonButtonEventArgs())
+                    panel.Controls.Add(button)
+                Next
+                page.Controls.Add(panel)
+                Ribbon.TabPages.Add(page)
+            Next
+        End Sub
+    End Class
+
+    ''' <summary>A grid showing a Table: a check column first, locked rows not editable.</summary>
+    Public Class Grid
+        Inherits DataGridView
+        Private shown As Table
+        Private ReadOnly definition As XElement
+        Public ReadOnly CheckColumn As New DataGridViewCheckBoxColumn() With {.HeaderText = "", .Width = 24}
+
+        Friend Sub New(definition As XElement)
+            Me.definition = definition
+            AllowUserToAddRows = False
+            Columns.Add(CheckColumn)
+        End Sub
+
+        Public Property Table As Table
+            Get
+                Return shown
+            End Get
+            Set(value As Table)
+                shown = value
+                DataSource = value.Binding
+                For Each c As DataGridViewColumn In Columns
+                    c.Visible = Not c.DataPropertyName.StartsWith("_")
+                Next
+            End Set
+        End Property
+
+        Protected Overrides Sub OnEnter(e As EventArgs)
+            GlobalProperties.CurrentTable = shown
+            MyBase.OnEnter(e)
+        End Sub
+
+        Private Function RowAt(index As Integer) As SD.DataRow
+            Return CType(Rows(index).DataBoundItem, DataRowView).Row
+        End Function
+
+        Protected Overrides Sub OnCellBeginEdit(e As DataGridViewCellCancelEventArgs)
+            If e.ColumnIndex <> CheckColumn.Index AndAlso New Row(RowAt(e.RowIndex)).Locked Then e.Cancel = True
+            MyBase.OnCellBeginEdit(e)
+        End Sub
+
+        Protected Overrides Sub OnCellFormatting(e As DataGridViewCellFormattingEventArgs)
+            If e.ColumnIndex = CheckColumn.Index AndAlso e.RowIndex >= 0 Then e.Value = shown.Checked.Contains(RowAt(e.RowIndex))
+            MyBase.OnCellFormatting(e)
+        End Sub
+
+        Protected Overrides Sub OnCellContentClick(e As DataGridViewCellEventArgs)
+            If e.ColumnIndex = CheckColumn.Index AndAlso e.RowIndex >= 0 Then
+                Dim row = RowAt(e.RowIndex)
+                If Not shown.Checked.Remove(row) Then shown.Checked.Add(row)
+                EndEdit()
+                InvalidateRow(e.RowIndex)
+            End If
+            MyBase.OnCellContentClick(e)
+        End Sub
+
+        Protected Overrides Sub OnCellDoubleClick(e As DataGridViewCellEventArgs)
+            MyBase.OnCellDoubleClick(e)
+            If e.RowIndex >= 0 Then Program.Fire(definition, "DoubleClick", New RowColEventArgs(shown, shown.Current))
+        End Sub
+    End Class
+
+    Public Class Form
+        Public ReadOnly Property Name As String
+        Friend ReadOnly Definition As XElement
+        Friend Window As WF.Form
+        Private items As NamedCollection(Of WinForm.Control)
+
+        Friend Sub New(definition As XElement)
+            Me.Definition = definition
+            Name = definition.@Name
+        End Sub
+
+        Public ReadOnly Property Controls As NamedCollection(Of WinForm.Control)
+            Get
+                Build()
+                Return items
+            End Get
+        End Property
+
+        ''' <summary>Builds the window and its controls from the definition, once until it is closed.</summary>
+        Friend Sub Build()
+            If Window IsNot Nothing Then Return
+            Window = New WF.Form() With {.Text = If(Definition.@Text, Name), .Size = New Size(820, 560), .StartPosition = FormStartPosition.CenterScreen}
+            items = New NamedCollection(Of WinForm.Control)(comparer:=StringComparer.OrdinalIgnoreCase)
+            Dim fields As New FlowLayoutPanel() With {.Dock = DockStyle.Fill, .AutoScroll = True}
+            Dim grids As New TableLayoutPanel() With {.Dock = DockStyle.Bottom, .Height = 0, .ColumnCount = 1}
+            Dim bound = If(Definition.@Bind Is Nothing, Nothing, Program.Tables(Definition.@Bind))
+            For Each def In Definition.Elements()
+                Dim control = WinForm.Control.Make(Me, def, bound)
+                items.Add(def.@Name, control)
+                If TypeOf control Is WinForm.Table Then
+                    grids.Height += 200
+                    grids.Controls.Add(control.BaseControl)
+                Else
+                    If Not TypeOf control Is WinForm.Button Then fields.Controls.Add(New Label() With {.Text = If(def.@Bind, def.@Name), .AutoSize = True, .Padding = New Padding(0, 6, 0, 0)})
+                    fields.Controls.Add(control.BaseControl)
+                End If
+            Next
+            Window.Controls.Add(fields)
+            Window.Controls.Add(grids)
+            AddHandler Window.FormClosed, Sub() Discard()
+        End Sub
+
+        Private Sub Discard()
+            Dim w = Window
+            Window = Nothing
+            If w IsNot Nothing AndAlso Not w.IsDisposed Then w.Dispose()
+        End Sub
+
+        Public ReadOnly Property Opened As Boolean
+            Get
+                Return Window IsNot Nothing AndAlso Window.Visible
+            End Get
+        End Property
+
+        ''' <summary>Shows the window and raises AfterLoad; an open window only comes to the front.</summary>
+        Public Sub Open(Optional left As Integer = Integer.MaxValue, Optional top As Integer = Integer.MaxValue)
+            If Opened Then
+                Window.Activate()
+                Return
+            End If
+            Build()
+            If left <> Integer.MaxValue AndAlso top <> Integer.MaxValue Then
+                Window.StartPosition = FormStartPosition.Manual
+                Window.Location = New Point(left, top)
+            End If
+            Window.Show()
+            Program.Fire(Definition, "AfterLoad", New FormEventArgs(Me))
+        End Sub
+
+        Public Sub Close()
+            If Window IsNot Nothing Then Window.Close()
+            Discard()
+        End Sub
+    End Class
+
+End Namespace

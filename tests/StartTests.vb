@@ -1,0 +1,64 @@
+Imports System.IO
+
+Public Class StartTests
+    <Fact>
+    Public Sub OuterSourceConnectsToHyMdbAndKeepsDataAcrossRuns()
+        Run(Sub()
+                Start()
+                Dim row = Tables("会员卡信息").AddNew()
+                row("会员卡名称") = "金卡"
+                DataTables("会员卡信息").Save()
+                Assert.True(File.Exists(Path.Combine(Folder, "HY.mdb")))
+                Start(reopen:=True)
+                Assert.Equal("金卡", DataTables("会员卡信息").Find("").Item("会员卡名称"))
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AnotherSourceKeepsItsConnectionString()
+        Run(Sub()
+                Start()
+                Dim xml = XElement.Load(Path.Combine(Folder, "Project.xml"))
+                xml.AddFirst(New XElement("DataSource", New XAttribute("Name", "其他"), New XAttribute("ConnectionString", "Data Source=other.xml")))
+                xml.Save(Path.Combine(Folder, "Project.xml"))
+                Start(reopen:=True)
+                Assert.True(File.Exists(Path.Combine(Folder, "other.xml")))
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub OnlyBillsOfTheLastTenDaysLoadAndTheOthersStayStored()
+        Run(Sub()
+                Start()
+                For Each days In {11, 1}
+                    Tables("客户消费单").AddNew()("消费日期") = Date.Today.AddDays(-days)
+                Next
+                DataTables("客户消费单").Save()
+                Start(reopen:=True)
+                Assert.Equal(1, Tables("客户消费单").Rows.Count)
+                Assert.Equal(Date.Today.AddDays(-1), Tables("客户消费单").Rows(0)("消费日期"))
+                Tables("客户消费单").AddNew()("消费日期") = Date.Today
+                DataTables("客户消费单").Save()
+                Dim stored = XElement.Load(Path.Combine(Folder, "Project.dat")).Elements("客户消费单").Count()
+                Assert.Equal(3, stored)
+                Assert.Equal(3, Tables("客户消费单").Current("消费单号"))
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub TheProgramShowsTheMainWindowAndEndsWhenItIsClosed()
+        Run(Sub()
+                Start()
+                Dim shown As Boolean
+                Dim timer As New Timer() With {.Interval = 200}
+                AddHandler timer.Tick, Sub()
+                                           timer.Stop()
+                                           shown = Program.MainWindow.Visible AndAlso Program.MainWindow.Grid.Table Is Tables("会员信息")
+                                           Program.MainWindow.Close()
+                                       End Sub
+                timer.Start()
+                Program.Main({Folder})
+                Assert.True(shown)
+            End Sub)
+    End Sub
+End Class

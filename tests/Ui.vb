@@ -1,0 +1,112 @@
+' Test helper: runs each test on one UI thread, opens a fresh copy of the project through the
+' program's own loading, and acts as a user would: ribbon and form buttons, typing, message boxes.
+Imports System.Collections.Concurrent
+Imports System.IO
+Imports System.Reflection
+Imports System.Threading
+Imports WF = System.Windows.Forms
+
+Public Module Ui
+    Private ReadOnly work As New BlockingCollection(Of Action)()
+    Private ReadOnly thread As Thread = StartThread()
+    Public Folder As String
+
+    Private Function StartThread() As Thread
+        Dim t As New Thread(Sub()
+                                For Each a In work.GetConsumingEnumerable()
+                                    a()
+                                Next
+                            End Sub) With {.IsBackground = True}
+        t.SetApartmentState(ApartmentState.STA)
+        t.Start()
+        Return t
+    End Function
+
+    ''' <summary>Runs the test body on the UI thread and hands back its failure.</summary>
+    Public Sub Run(body As Action)
+        Dim failure As Exception = Nothing
+        Using done As New ManualResetEventSlim()
+            work.Add(Sub()
+                         Try
+                             body()
+                         Catch ex As Exception
+                             failure = ex
+                         End Try
+                         done.Set()
+                     End Sub)
+            done.Wait()
+        End Using
+        If failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(failure).Throw()
+    End Sub
+
+    ''' <summary>Copies the project to a new folder (or reopens the given one) and opens it.</summary>
+    Public Function Start(Optional reopen As Boolean = False) As MainWindow
+        If Not reopen Then
+            Folder = Path.Combine(Path.GetTempPath(), "fx" & Guid.NewGuid().ToString("N"))
+            Directory.CreateDirectory(Folder)
+            Dim source = Path.Combine(Path.GetDirectoryName(GetType(Ui).Assembly.Location), "..", "Project")
+            For Each f In Directory.GetFiles(source, "*.xml")
+                File.Copy(f, Path.Combine(Folder, Path.GetFileName(f)))
+            Next
+        End If
+        Dim window = Program.Open(Folder)
+        window.Show()
+        WF.Application.DoEvents()
+        Return window
+    End Function
+
+    ''' <summary>Clicks a ribbon button, its tab selected first.</summary>
+    Public Sub Ribbon(text As String)
+        For Each page As TabPage In Program.MainWindow.Ribbon.TabPages
+            For Each b As WF.Control In page.Controls(0).Controls
+                If b.Text = text Then
+                    Program.MainWindow.Ribbon.SelectedTab = page
+                    CType(b, WF.Button).PerformClick()
+                    Return
+                End If
+            Next
+        Next
+        Throw New ArgumentException(text)
+    End Sub
+
+    Public Function Ctl(form As String, name As String) As WinForm.Control
+        Return GlobalProperties.Forms(form).Controls(name)
+    End Function
+
+    ''' <summary>Types the text into the control and presses Enter.</summary>
+    Public Sub Type(form As String, name As String, text As String)
+        Dim c = Ctl(form, name).BaseControl
+        c.Focus()
+        c.Text = text
+        GetType(WF.Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {New KeyEventArgs(Keys.Enter)})
+    End Sub
+
+    ''' <summary>Clicks the form's button of that name.</summary>
+    Public Sub Click(form As String, name As String)
+        CType(Ctl(form, name), WinForm.Button).PerformClick()
+    End Sub
+
+    ''' <summary>Runs the action and returns what the message box it showed said (closing it),
+    ''' or Nothing when it showed none.</summary>
+    Public Function Says(action As Action) As String
+        Dim said As String = Nothing
+        Dim timer As New WF.Timer() With {.Interval = 50}
+        AddHandler timer.Tick, Sub()
+                                   For Each f As WF.Form In WF.Application.OpenForms
+                                       Dim text = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+                                       If text IsNot Nothing Then
+                                           said = text.GetValue(f)
+                                           f.Close()
+                                           Return
+                                       End If
+                                   Next
+                               End Sub
+        timer.Start()
+        Try
+            action()
+        Finally
+            timer.Dispose()
+        End Try
+        Return said
+    End Function
+End Module
