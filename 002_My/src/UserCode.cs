@@ -30,6 +30,7 @@ public sealed class UserCode
 
 	public static void Click_0e269924(RibbonButtonEventArgs e)
 	{
+		GlobalProperties.Tables["会员充值"].AddNew()["充值日期"] = DateAndTime.Today;
 		GlobalProperties.Forms["积分兑换"].Open(int.MaxValue, int.MaxValue);
 	}
 

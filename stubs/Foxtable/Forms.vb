@@ -54,11 +54,15 @@ Namespace Foxtable
             Set(value As Table)
                 shown = value
                 DataSource = value.Binding
-                For Each c As DataGridViewColumn In Columns
-                    c.Visible = Not c.DataPropertyName.StartsWith("_")
-                Next
             End Set
         End Property
+
+        Protected Overrides Sub OnDataBindingComplete(e As DataGridViewBindingCompleteEventArgs)
+            For Each c As DataGridViewColumn In Columns
+                c.Visible = Not c.DataPropertyName.StartsWith("_")
+            Next
+            MyBase.OnDataBindingComplete(e)
+        End Sub
 
         Protected Overrides Sub OnEnter(e As EventArgs)
             GlobalProperties.CurrentTable = shown
