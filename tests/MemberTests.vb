@@ -1,5 +1,5 @@
 Public Class MemberTests
-    Private Shared Function AddMember(card As String, Optional group As String = Nothing, Optional birthday As Object = Nothing) As Row
+    Friend Shared Function AddMember(card As String, Optional group As String = Nothing, Optional birthday As Object = Nothing) As Row
         Dim row = Tables("会员信息").AddNew()
         row("会员卡号") = card
         row("姓名") = "会员" & card

@@ -45,8 +45,10 @@ Public Module Ui
             Folder = Path.Combine(Path.GetTempPath(), "fx" & Guid.NewGuid().ToString("N"))
             Directory.CreateDirectory(Folder)
             Dim source = Path.Combine(Path.GetDirectoryName(GetType(Ui).Assembly.Location), "..", "Project")
-            For Each f In Directory.GetFiles(source, "*.xml")
-                File.Copy(f, Path.Combine(Folder, Path.GetFileName(f)))
+            File.Copy(Path.Combine(source, "Project.xml"), Path.Combine(Folder, "Project.xml"))
+            Directory.CreateDirectory(Path.Combine(Folder, "Attachments"))
+            For Each f In Directory.GetFiles(Path.Combine(source, "Attachments"))
+                File.Copy(f, Path.Combine(Folder, "Attachments", Path.GetFileName(f)))
             Next
         End If
         Dim window = Program.Open(Folder)
@@ -84,6 +86,14 @@ Public Module Ui
     ''' <summary>Clicks the form's button of that name.</summary>
     Public Sub Click(form As String, name As String)
         CType(Ctl(form, name), WinForm.Button).PerformClick()
+    End Sub
+
+    ''' <summary>Calls a grid's handler of a user's act (OnCellDoubleClick, OnCellContentClick) on a cell.</summary>
+    Public Sub OnCell(form As String, grid As String, act As String, row As Integer)
+        Dim g As DataGridView = Ctl(form, grid).BaseControl
+        g.Focus()
+        g.CurrentCell = g.Rows(row).Cells(0)
+        GetType(DataGridView).GetMethod(act, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(g, {New DataGridViewCellEventArgs(0, row)})
     End Sub
 
     ''' <summary>Runs the action and returns what the message box it showed said (closing it),

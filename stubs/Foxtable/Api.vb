@@ -85,7 +85,7 @@ Namespace Foxtable
 
         Public ReadOnly Property FileSys As New FileSysCommands()
         Public ReadOnly Property ProjectConfig As New ProjectConfigFile()
-        Public ReadOnly Property Functions As New ProjectFunctions()
+        Public ReadOnly Property Functions As New FunctionRunner()
 
         ''' <summary>A stable id of this machine.</summary>
         Public ReadOnly Property ComputerId As String
@@ -133,7 +133,7 @@ Namespace Foxtable
     End Class
 
     ''' <summary>Runs the project's own functions by name.</summary>
-    Public Class ProjectFunctions
+    Public Class FunctionRunner
         Public Function Execute(name As String, ParamArray args As Object()) As Object
             Return Program.Invoke(name, args)
         End Function

@@ -86,7 +86,23 @@ Namespace Foxtable
         Friend Sub New(base As SD.DataTable, definition As XElement)
             Me.Base = base
             Me.Definition = definition
-            AddHandler base.ColumnChanged, Sub(sender, e) If Not Program.Quiet Then Program.Fire(definition, "DataColChanged", New DataColEventArgs(New DataCol(e.Column.ColumnName), New DataRow(e.Row)))
+            AddHandler base.ColumnChanged, Sub(sender, e)
+                                               If Program.Quiet Then Return
+                                               If e.Row.HasVersion(DataRowVersion.Proposed) Then pending.Add(Tuple.Create(e.Row, e.Column.ColumnName)) Else ColChanged(e.Row, e.Column.ColumnName)
+                                           End Sub
+            AddHandler base.RowChanged, Sub(sender, e)
+                                            For Each p In pending.Where(Function(x) x.Item1 Is e.Row).ToList()
+                                                pending.Remove(p)
+                                                ColChanged(p.Item1, p.Item2)
+                                            Next
+                                        End Sub
+        End Sub
+
+        ''' <summary>Edits made in a grid are pending until the row's edit ends: DataColChanged comes then.</summary>
+        Private ReadOnly pending As New List(Of Tuple(Of SD.DataRow, String))
+
+        Private Sub ColChanged(row As SD.DataRow, col As String)
+            Program.Fire(Definition, "DataColChanged", New DataColEventArgs(New DataCol(col), New DataRow(row)))
         End Sub
 
         Public ReadOnly Property Name As String

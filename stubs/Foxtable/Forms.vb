@@ -83,6 +83,11 @@ Namespace Foxtable
             MyBase.OnCellFormatting(e)
         End Sub
 
+        Protected Overrides Sub OnCellEndEdit(e As DataGridViewCellEventArgs)
+            MyBase.OnCellEndEdit(e)
+            CType(Rows(e.RowIndex).DataBoundItem, DataRowView).EndEdit()
+        End Sub
+
         Protected Overrides Sub OnCellContentClick(e As DataGridViewCellEventArgs)
             If e.ColumnIndex = CheckColumn.Index AndAlso e.RowIndex >= 0 Then
                 Dim row = RowAt(e.RowIndex)
