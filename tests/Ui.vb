@@ -96,19 +96,27 @@ Public Module Ui
         GetType(DataGridView).GetMethod(act, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(g, {New DataGridViewCellEventArgs(0, row)})
     End Sub
 
-    ''' <summary>Runs the action and returns what the message box it showed said (closing it),
-    ''' or Nothing when it showed none.</summary>
-    Public Function Says(action As Action) As String
-        Dim said As String = Nothing
+    ''' <summary>Runs the action and returns what the message box it showed said (closing it), or
+    ''' Nothing when it showed none; input boxes and file dialogs get the answers in turn (Nothing cancels).</summary>
+    Public Function Says(action As Action, ParamArray answers As String()) As String
+        Dim said As String = Nothing, asked = 0
         Dim timer As New WF.Timer() With {.Interval = 50}
         AddHandler timer.Tick, Sub()
-                                   For Each f As WF.Form In WF.Application.OpenForms
+                                   For Each f In WF.Application.OpenForms.Cast(Of WF.Form)().ToList()
                                        Dim text = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
-                                       If text IsNot Nothing Then
-                                           said = text.GetValue(f)
-                                           f.Close()
-                                           Return
+                                       If text IsNot Nothing Then said = text.GetValue(f)
+                                       If f.Name = "InputBox" OrElse f.GetType().Name = "DialogForm" Then
+                                           Dim answer = answers(asked)
+                                           asked += 1
+                                           Dim all = Descendants(f)
+                                           If answer Is Nothing Then
+                                               f.Close()
+                                           Else
+                                               all.First(Function(c) TypeOf c Is WF.TextBox OrElse (TypeOf c Is WF.ComboBox AndAlso CType(c, WF.ComboBox).DropDownStyle = ComboBoxStyle.DropDown)).Text = answer
+                                               CType(all.First(Function(c) c.Text = "确定" OrElse c.Text = "Save"), WF.Button).PerformClick()
+                                           End If
                                        End If
+                                       If text IsNot Nothing Then f.Close()
                                    Next
                                End Sub
         timer.Start()
@@ -118,5 +126,13 @@ Public Module Ui
             timer.Dispose()
         End Try
         Return said
+    End Function
+
+    Private Function Descendants(c As WF.Control) As List(Of WF.Control)
+        Dim all As New List(Of WF.Control) From {c}
+        For Each child As WF.Control In c.Controls
+            all.AddRange(Descendants(child))
+        Next
+        Return all
     End Function
 End Module

@@ -142,8 +142,14 @@ Namespace Foxtable
     Public Class Process
         Public Property File As String
 
+        ''' <summary>Hands File to the desktop's opener through System.Diagnostics.Process.Start (Mono's
+        ''' own shell-execute of an address does not reach the opener on Linux).</summary>
         Public Sub Start()
-            Diagnostics.Process.Start(File)
+            If Environment.OSVersion.Platform = PlatformID.Unix Then
+                Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo("xdg-open", """" & File & """") With {.UseShellExecute = False})
+            Else
+                Diagnostics.Process.Start(File)
+            End If
         End Sub
     End Class
 

@@ -12,6 +12,7 @@ Namespace Foxtable
         Inherits WF.Form
         Public ReadOnly Grid As Grid
         Public ReadOnly Ribbon As New TabControl() With {.Dock = DockStyle.Top, .Height = 90}
+        Public ReadOnly Subtotals As New Label() With {.Dock = DockStyle.Bottom, .Visible = False}
 
         Friend Sub New(definition As XElement, mainTable As Table)
             Text = "Foxtable - " & Program.ProjectPath
@@ -19,6 +20,8 @@ Namespace Foxtable
             Grid = New Grid(Nothing) With {.Dock = DockStyle.Fill, .Table = mainTable}
             Controls.Add(Grid)
             Controls.Add(Ribbon)
+            Controls.Add(Subtotals)
+            AddHandler Grid.DataBindingComplete, Sub() ShowSubtotals()
             For Each tabDef In definition.<Ribbon>.<Tab>
                 Dim page As New TabPage(tabDef.@Text)
                 Dim panel As New FlowLayoutPanel() With {.Dock = DockStyle.Fill}
@@ -31,6 +34,13 @@ Namespace Foxtable
                 page.Controls.Add(panel)
                 Ribbon.TabPages.Add(page)
             Next
+        End Sub
+        ''' <summary>The line of sums of the main table's numeric columns, over its visible rows.</summary>
+        Friend Sub ShowSubtotals()
+            If Not Subtotals.Visible Then Return
+            Dim view = CType(Grid.Table.Binding.List, DataView)
+            Dim numeric = view.Table.Columns.Cast(Of DataColumn)().Where(Function(c) Not c.ColumnName.StartsWith("_") AndAlso {GetType(Double), GetType(Integer), GetType(Single)}.Contains(c.DataType))
+            Subtotals.Text = "合计  " & String.Join("  ", numeric.Select(Function(c) c.ColumnName & "=" & view.Cast(Of DataRowView)().Sum(Function(r) If(r(c.ColumnName) Is DBNull.Value, 0, CDbl(r(c.ColumnName))))))
         End Sub
     End Class
 
@@ -62,6 +72,14 @@ Namespace Foxtable
                 c.Visible = Not c.DataPropertyName.StartsWith("_")
             Next
             MyBase.OnDataBindingComplete(e)
+        End Sub
+
+        ''' <summary>The data column of the current cell, kept while the check column or no cell is current.</summary>
+        Friend CurrentColumn As String
+
+        Protected Overrides Sub OnCurrentCellChanged(e As EventArgs)
+            If CurrentCell IsNot Nothing AndAlso CurrentCell.OwningColumn.DataPropertyName <> "" Then CurrentColumn = CurrentCell.OwningColumn.DataPropertyName
+            MyBase.OnCurrentCellChanged(e)
         End Sub
 
         Protected Overrides Sub OnEnter(e As EventArgs)

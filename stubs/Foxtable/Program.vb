@@ -82,6 +82,8 @@ Namespace Foxtable
             Load()
 
             GlobalProperties.CurrentTable = Tables(Definition.@MainTable)
+            GlobalProperties.User.Name = Environment.UserName
+            SeeUser(Environment.UserName)
             MainWindow = New MainWindow(Definition, Tables(Definition.@MainTable))
             Return MainWindow
         End Function
@@ -102,6 +104,16 @@ Namespace Foxtable
             Finally
                 Quiet = False
             End Try
+        End Sub
+
+        ''' <summary>The user names the project has seen, kept in its config.</summary>
+        Friend Function UsersSeen() As List(Of String)
+            Return CStr(GlobalProperties.ProjectConfig.GetConfigValue("Users", "")).Split({"|"c}, StringSplitOptions.RemoveEmptyEntries).ToList()
+        End Function
+
+        Friend Sub SeeUser(name As String)
+            Dim seen = UsersSeen()
+            If Not seen.Contains(name) Then GlobalProperties.ProjectConfig.SaveConfigValue("Users", String.Join("|", seen.Append(name)))
         End Sub
 
         Private Structure Column

@@ -58,6 +58,15 @@ Namespace Foxtable
             End Set
         End Property
 
+        Friend Property Sort As String
+            Get
+                Return CType(Binding.List, DataView).Sort
+            End Get
+            Set(value As String)
+                CType(Binding.List, DataView).Sort = value
+            End Set
+        End Property
+
         Public Property ApplyFilter As Boolean
             Get
                 Return filterOn
