@@ -99,7 +99,11 @@ Public Class SystemTests
                 Diagnostics.Process.Start("chmod", "+x " & opener).WaitForExit()
                 Environment.SetEnvironmentVariable("PATH", Folder & ":" & Environment.GetEnvironmentVariable("PATH"))
                 Click("系统注册", "官网")
-                Threading.Thread.Sleep(1000)
+                Dim waited = 0
+                While Not File.Exists(opener & ".log") AndAlso waited < 100
+                    Threading.Thread.Sleep(100)
+                    waited += 1
+                End While
                 Assert.Equal("http://www.vendor.example/", File.ReadAllText(opener & ".log").Trim())
             End Sub)
     End Sub
