@@ -161,6 +161,7 @@ Namespace Foxtable
             Next
             Window.Controls.Add(fields)
             Window.Controls.Add(grids)
+            Window.Height = 340 + grids.Height
             AddHandler Window.FormClosed, Sub() Discard()
         End Sub
 
