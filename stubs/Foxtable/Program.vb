@@ -44,7 +44,6 @@ Namespace Foxtable
             Tables = New NamedCollection(Of Table)(AddressOf FormTable)
             DataTables = New NamedCollection(Of DataTable)()
             Forms = New NamedCollection(Of Form)(Function(name) MakeForm(name))
-            Stores = New List(Of Store)()
 
             Dim sources As New Dictionary(Of String, Store)
             For Each source In Definition.<DataSource>
@@ -78,7 +77,7 @@ Namespace Foxtable
                     Data.Tables(def.@Name).Columns.Add(col.Name, col.Type, col.Expression)
                 Next
             Next
-            Stores.AddRange(sources.Values.Distinct())
+            Stores = sources.Values.ToList()
             Load()
 
             GlobalProperties.CurrentTable = Tables(Definition.@MainTable)
