@@ -1,10 +1,6 @@
 Public Class GoodsTests
     Friend Shared Sub AddGoods(code As String, stock As Double, Optional type As String = "饮料")
-        Dim row = Tables("商品资料").AddNew()
-        Dim values = {"商品货号", code, "商品名称", "品" & code, "商品类型", type, "商品品牌", "牌", "成本价格", 5, "零售价格", 10, "会员价格", 8, "库存数量", stock, "提成比率", 0.1}
-        For i = 0 To values.Length - 1 Step 2
-            row(values(i)) = values(i + 1)
-        Next
+        Fill(Tables("商品资料").AddNew(), "商品货号", code, "商品名称", "品" & code, "商品类型", type, "商品品牌", "牌", "成本价格", 5, "零售价格", 10, "会员价格", 8, "库存数量", stock, "提成比率", 0.1)
     End Sub
 
     <Fact>
@@ -31,8 +27,7 @@ Public Class GoodsTests
                 Click("添加商品资料", "取消")
                 Assert.Equal(2, Tables("商品资料").Rows.Count)
                 For Each s In {"商品货号 1002", "商品名称 雪碧", "商品类型 饮料", "主条码 "}
-                    Type("商品资料", "ComboBox1", s.Split(" "c)(0))
-                    Type("商品资料", "TextBox1", s.Split(" "c)(1))
+                    Type("商品资料", "ComboBox1", s.Split(" "c)(0), "TextBox1", s.Split(" "c)(1))
                     Click("商品资料", "查询")
                     Assert.Equal(If(s.EndsWith(" "), 2, 1), Tables("商品资料").Rows.Count)
                 Next
@@ -150,8 +145,7 @@ Public Class GoodsTests
                 Click("员工信息", "修改")
                 Type("添加员工信息", "TextBox2", "13900")
                 Click("添加员工信息", "保存")
-                Type("员工信息", "ComboBox1", "手机号")
-                Type("员工信息", "TextBox1", "13900")
+                Type("员工信息", "ComboBox1", "手机号", "TextBox1", "13900")
                 Click("员工信息", "查询")
                 Assert.Equal({1, "王五"}, {Tables("员工信息").Rows.Count, Tables("员工信息").Current("姓名")})
                 Click("员工信息", "删除")
@@ -174,8 +168,7 @@ Public Class GoodsTests
                 Assert.Equal("该供应商已经激活!", Says(Sub() Click("供应商信息", "激活")))
                 Click("供应商信息", "冻结")
                 Assert.Equal("该供应商已经冻结!", Says(Sub() Click("供应商信息", "冻结")))
-                Type("供应商信息", "ComboBox1", "供应商名称")
-                Type("供应商信息", "TextBox1", "甲")
+                Type("供应商信息", "ComboBox1", "供应商名称", "TextBox1", "甲")
                 Click("供应商信息", "查询")
                 Assert.Equal("正常", Tables("供应商信息").Current("往来状态"))
                 Click("供应商信息", "删除")

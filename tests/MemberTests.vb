@@ -1,18 +1,7 @@
 Public Class MemberTests
     Friend Shared Function AddMember(card As String, Optional group As String = Nothing, Optional birthday As Object = Nothing) As Row
-        Dim row = Tables("会员信息").AddNew()
-        row("会员卡号") = card
-        row("姓名") = "会员" & card
-        row("手机号") = "139" & card
-        row("折扣") = 0.9
-        row("余额") = 100
-        row("积分") = 50
-        row("卡状态") = "正常"
-        row("有效期") = Date.Today.AddYears(1)
-        row("确认密码") = "111"
-        row("选择分组") = group
-        row("生日") = birthday
-        Return row
+        Return Fill(Tables("会员信息").AddNew(), "会员卡号", card, "姓名", "会员" & card, "手机号", "139" & card, "折扣", 0.9, "余额", 100, "积分", 50,
+                    "卡状态", "正常", "有效期", Date.Today.AddYears(1), "确认密码", "111", "选择分组", group, "生日", birthday)
     End Function
 
     <Fact>
@@ -37,6 +26,8 @@ Public Class MemberTests
                 Start()
                 AddMember("1001", "VIP").Save()
                 Ribbon("会员管理")
+                Type("会员管理", "ComboBox1", "会员卡号", "TextBox1", "1001")
+                Click("会员管理", "查询")
                 Click("会员管理", "新增")
                 Assert.Equal("会员卡号不能为空!", Says(Sub() Click("添加会员信息", "保存")))
                 Ctl("添加会员信息", "ComboBox2").Select()
@@ -45,15 +36,12 @@ Public Class MemberTests
                 Assert.Equal("密码输入不一致,请重新输入!", Says(Sub() Type("添加会员信息", "TextBox13", "321")))
                 Assert.Null(Ctl("添加会员信息", "TextBox13").Value)
                 Assert.True(Tables("会员信息").Current.IsNull("确认密码"))
-                Type("添加会员信息", "TextBox1", "1002")
-                Type("添加会员信息", "TextBox2", "张三")
-                Type("添加会员信息", "NumericComboBox1", "0.8")
+                Type("添加会员信息", "TextBox1", "1002", "TextBox2", "张三", "NumericComboBox1", "0.8")
                 Click("添加会员信息", "保存")
                 Assert.False(Forms("添加会员信息").Opened)
                 Start(reopen:=True)
                 Dim saved = DataTables("会员信息").Find("会员卡号 = '1002'")
-                Assert.Equal(0.8, saved("折扣"))
-                Assert.Equal("张三", saved("姓名"))
+                Assert.Equal({0.8, "张三"}, {saved("折扣"), saved("姓名")})
                 Assert.Equal(2, DataTables("会员信息").DataRows.Count)
 
                 Ribbon("会员管理")
@@ -68,16 +56,6 @@ Public Class MemberTests
                 Assert.True(Tables("会员信息").Current.Locked)
                 Click("会员管理", "删除")
                 Assert.Equal(1, Tables("会员信息").Rows.Count)
-            End Sub)
-    End Sub
-
-    <Fact>
-    Public Sub LockedRowCannotBeEditedThroughBoundControls()
-        Run(Sub()
-                Start()
-                AddMember("1001").Locked = True
-                Forms("添加会员信息").Open()
-                Assert.True(CType(Ctl("添加会员信息", "TextBox2").BaseControl, TextBox).ReadOnly)
             End Sub)
     End Sub
 
@@ -107,8 +85,7 @@ Public Class MemberTests
                 Assert.Equal("该会员卡已经冻结!", Says(Sub() Click("会员卡信息", "冻结")))
                 Click("会员卡信息", "激活")
                 Assert.Equal("该会员卡已经激活!", Says(Sub() Click("会员卡信息", "激活")))
-                Type("会员卡信息", "ComboBox1", "会员卡名称")
-                Type("会员卡信息", "TextBox1", "金卡")
+                Type("会员卡信息", "ComboBox1", "会员卡名称", "TextBox1", "金卡")
                 Click("会员卡信息", "查询")
                 Assert.Equal(1, Tables("会员卡信息").Rows.Count)
                 Click("会员卡信息", "删除")
@@ -125,8 +102,7 @@ Public Class MemberTests
                 AddMember("1002")
                 Ribbon("会员管理")
                 For Each s In {"会员卡号 1002", "姓名 会员1001", "手机号 1391002"}
-                    Type("会员管理", "ComboBox1", s.Split(" "c)(0))
-                    Type("会员管理", "TextBox1", s.Split(" "c)(1))
+                    Type("会员管理", "ComboBox1", s.Split(" "c)(0), "TextBox1", s.Split(" "c)(1))
                     Click("会员管理", "查询")
                     Assert.Equal(1, Tables("会员信息").Rows.Count)
                 Next
@@ -142,9 +118,15 @@ Public Class MemberTests
                 Start()
                 AddMember("1001")
                 Ribbon("会员管理")
+                Forms("添加会员信息").Open()
+                Click("添加会员信息", "保存")
                 Click("会员管理", "换卡")
                 Type("会员换卡", "TextBox1", "2001")
                 Click("会员换卡", "保存")
+                Click("会员管理", "有效期")
+                Type("有效期延长", "DateTimePicker1", "2030-05-01")
+                Click("有效期延长", "保存")
+                Assert.Equal(#5/1/2030#, Tables("会员信息").Current("有效期"))
                 Click("会员管理", "有效期")
                 Click("有效期延长", "永久")
                 Click("有效期延长", "保存")
@@ -153,9 +135,7 @@ Public Class MemberTests
 
                 Ribbon("会员管理")
                 Click("会员管理", "改密码")
-                Type("密码修改", "TextBox2", "999")
-                Type("密码修改", "TextBox3", "222")
-                Type("密码修改", "TextBox4", "222")
+                Type("密码修改", "TextBox2", "999", "TextBox3", "222", "TextBox4", "222")
                 Assert.Equal("原密码输入不正确,请重新输入!", Says(Sub() Click("密码修改", "确认")))
                 Assert.Equal("111", Tables("会员信息").Current("确认密码"))
                 Type("密码修改", "TextBox2", "111")
@@ -174,19 +154,13 @@ Public Class MemberTests
                 Assert.Equal("会员卡号不能为空!", Says(Sub() Click("会员充值", "确认")))
                 Assert.Equal("会员卡号错误请核对后重新输入!", Says(Sub() Type("会员充值", "TextBox1", "9999")))
                 Type("会员充值", "TextBox1", "1001")
-                Assert.Equal("会员1001", Ctl("会员充值", "TextBox2").Value)
-                Assert.Equal("1391001", Ctl("会员充值", "TextBox4").Value)
-                Type("会员充值", "NumericComboBox1", "200")
-                Type("会员充值", "NumericComboBox2", "20")
-                Type("会员充值", "NumericComboBox4", "180")
+                Assert.Equal({"会员1001", "1391001"}, {Ctl("会员充值", "TextBox2").Value, Ctl("会员充值", "TextBox4").Value})
+                Type("会员充值", "NumericComboBox1", "200", "NumericComboBox2", "20", "NumericComboBox4", "180")
                 Click("会员充值", "确认")
                 Dim member = DataTables("会员信息").Find("")
-                Assert.Equal(300.0, member("余额"))
-                Assert.Equal(70.0, member("积分"))
+                Assert.Equal({300.0, 70.0}, {member("余额"), member("积分")})
                 Dim topUp = Tables("会员充值").Current
-                Assert.Equal(member("客户ID"), topUp("客户ID"))
-                Assert.Equal(180.0, topUp("实收金额"))
-                Assert.Equal(Date.Today, topUp("充值日期"))
+                Assert.Equal({member("客户ID"), 180.0, Date.Today}, {topUp("客户ID"), topUp("实收金额"), topUp("充值日期")})
             End Sub)
     End Sub
 
@@ -199,15 +173,11 @@ Public Class MemberTests
                 Type("会员充值", "TextBox1", "1001")
                 Click("会员充值", "确认")
                 Ribbon("积分兑换")
-                Type("积分兑换", "TextBox1", "1001")
-                Type("积分兑换", "NumericComboBox1", "20")
-                Type("积分兑换", "NumericComboBox2", "30")
+                Type("积分兑换", "TextBox1", "1001", "NumericComboBox1", "20", "NumericComboBox2", "30")
                 Click("积分兑换", "确认")
                 Assert.Equal(2, Tables("会员充值").Rows.Count)
-                Assert.Equal(-30.0, Tables("会员充值").Current("增加积分"))
-                Assert.Equal(20.0, Tables("会员充值").Current("充值金额"))
-                Assert.Equal(120.0, DataTables("会员信息").Find("")("余额"))
-                Assert.Equal(20.0, DataTables("会员信息").Find("")("积分"))
+                Assert.Equal({-30.0, 20.0}, {Tables("会员充值").Current("增加积分"), Tables("会员充值").Current("充值金额")})
+                Assert.Equal({120.0, 20.0}, {DataTables("会员信息").Find("")("余额"), DataTables("会员信息").Find("")("积分")})
             End Sub)
     End Sub
 

@@ -45,20 +45,36 @@ Public Class StartTests
             End Sub)
     End Sub
 
+    Private Shared shown As Boolean, failure As String, said As String
+
+    ''' <summary>In the program's loop: a quantity with no goods code fails the handler's filter.</summary>
+    Private Shared Sub InTheLoop(timer As Object, e As EventArgs)
+        timer.Stop()
+        shown = Program.MainWindow.Visible AndAlso Program.MainWindow.Grid.Table Is Tables("会员信息")
+        Ribbon("商品资料")
+        Click("商品资料", "入库")
+        said = Says(Sub()
+                        Try
+                            Type("入库信息", "NumericComboBox1", "8")
+                        Catch ex As Exception
+                            failure = ex.Message
+                            Application.OnThreadException(ex)
+                        End Try
+                    End Sub)
+        shown = shown AndAlso Program.MainWindow.Visible
+        Program.MainWindow.Close()
+    End Sub
+
     <Fact>
-    Public Sub TheProgramShowsTheMainWindowAndEndsWhenItIsClosed()
+    Public Sub TheProgramShowsTheMainWindowAndHandlerErrorsAndEndsWhenItIsClosed()
         Run(Sub()
                 Start()
-                Dim shown As Boolean
                 Dim timer As New Timer() With {.Interval = 200}
-                AddHandler timer.Tick, Sub()
-                                           timer.Stop()
-                                           shown = Program.MainWindow.Visible AndAlso Program.MainWindow.Grid.Table Is Tables("会员信息")
-                                           Program.MainWindow.Close()
-                                       End Sub
+                AddHandler timer.Tick, AddressOf InTheLoop
                 timer.Start()
                 Program.Main({Folder})
                 Assert.True(shown)
+                Assert.Equal(failure, said)
             End Sub)
     End Sub
 End Class

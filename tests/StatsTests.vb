@@ -1,23 +1,17 @@
 Public Class StatsTests
-    Private Shared Function Line(seller As String, day As Date, values As Double()) As Row
-        Dim row = Tables("客户消费").AddNew()
-        row("导购员") = seller
-        row("消费日期") = day
-        For i = 0 To values.Length - 1
-            row({"价格合计", "会员价合计", "打折后合计"}(i)) = values(i)
-        Next
-        Return row
-    End Function
+    Private Shared Sub Line(seller As String, day As Date, price As Double, member As Double, pay As Double)
+        Fill(Tables("客户消费").AddNew(), "导购员", seller, "消费日期", day, "价格合计", price, "会员价合计", member, "打折后合计", pay)
+    End Sub
 
     <Fact>
     Public Sub DailySalesBySalespersonAndMonth()
         Run(Sub()
                 Start()
-                Line("甲", #11/10/2025#, {100, 90, 80})
-                Line("甲", #10/5/2026#, {50, 40, 40})
-                Line("甲", #11/3/2026#, {150, 100, 120})
-                Line("乙", #11/20/2026#, {60, 60, 60})
-                Line("乙", #11/21/2026#, {40, 40, 40})
+                Line("甲", #11/10/2025#, 100, 90, 80)
+                Line("甲", #10/5/2026#, 50, 40, 40)
+                Line("甲", #11/3/2026#, 150, 100, 120)
+                Line("乙", #11/20/2026#, 60, 60, 60)
+                Line("乙", #11/21/2026#, 40, 40, 40)
                 Ribbon("日常销售统计")
                 Assert.Same(Tables("日常销售统计"), MainTable)
                 Dim got = DataTables("日常销售统计").DataRows.Select(Function(r) String.Join(" ", {"导购员", "年", "月", "价格合计", "会员价合计_占比", "价格合计_同比", "打折后合计_环比"}.Select(Function(c) Convert.ToString(r(c))))).ToArray()
@@ -50,6 +44,7 @@ Public Class StatsTests
                 Dim got = DataTables("窗口1_Table1").DataRows.Select(Function(r) String.Join(" ", {"成本额", "销售_卡扣", "销售_现金", "销售_销售额", "利润"}.Select(Function(c) Convert.ToString(r(c))))).ToArray()
                 Assert.Equal({"10 30 10 40 30", "5    ", " 0 20 20 "}, got)
                 Assert.Equal(3, Tables("窗口1_Table1").Rows.Count)
+                Assert.Equal(7, CType(Ctl("窗口1", "Table1").BaseControl, DataGridView).Columns.Cast(Of DataGridViewColumn)().Count(Function(c) c.Visible))
             End Sub)
     End Sub
 End Class

@@ -5,18 +5,24 @@ Public Class SystemTests
         Return String.Join(",", Enumerable.Range(0, MainTable.Rows.Count).Select(Function(i) MainTable.Rows(i)("会员卡号")))
     End Function
 
-    Private Shared Sub Members(column As String)
+    Private Shared Sub Members()
         Start()
         For Each card In {"31", "12", "23"}
             MemberTests.AddMember(card)("余额") = CDbl(card)
         Next
+    End Sub
+
+    Private Shared Sub Pick(column As String)
         Program.MainWindow.Grid.CurrentCell = Program.MainWindow.Grid.Rows(1).Cells(column)
     End Sub
 
     <Fact>
     Public Sub SortAndFilterTheMainGridByItsCurrentColumn()
         Run(Sub()
-                Members("会员卡号")
+                Members()
+                Ribbon("降序")
+                Assert.Equal("23,12,31", Cards())
+                Pick("会员卡号")
                 For Each s In {"升序 12,23,31", "降序 31,23,12", "撤销排序 31,12,23"}
                     Ribbon(s.Split(" "c)(0))
                     Assert.Equal(s.Split(" "c)(1), Cards())
@@ -31,20 +37,24 @@ Public Class SystemTests
                     Assert.Equal(p(2), Cards())
                     MainTable.ApplyFilter = False
                 Next
-                Program.MainWindow.Grid.CurrentCell = Program.MainWindow.Grid.Rows(1).Cells("余额")
+                Ribbon("小计模式")
+                Pick("余额")
                 Says(Sub() Ribbon("区间"), "12", "25")
                 Assert.Equal("12,23", Cards())
-                Ribbon("小计模式")
                 Assert.Contains("余额=35", Program.MainWindow.Subtotals.Text)
                 Ribbon("小计模式")
                 Assert.False(Program.MainWindow.Subtotals.Visible)
+                Ribbon("充值记录")
+                Ribbon("降序")
+                Ribbon("等于")
+                Assert.Equal("[客户ID] Is Null", MainTable.Filter)
             End Sub)
     End Sub
 
     <Fact>
     Public Sub SaveInitializeAndExit()
         Run(Sub()
-                Members("会员卡号")
+                Members()
                 Ribbon("保存")
                 MemberTests.AddMember("44")
                 Ribbon("初始化")

@@ -46,10 +46,7 @@ Public Module Ui
             Directory.CreateDirectory(Folder)
             Dim source = Path.Combine(Path.GetDirectoryName(GetType(Ui).Assembly.Location), "..", "Project")
             File.Copy(Path.Combine(source, "Project.xml"), Path.Combine(Folder, "Project.xml"))
-            Directory.CreateDirectory(Path.Combine(Folder, "Attachments"))
-            For Each f In Directory.GetFiles(Path.Combine(source, "Attachments"))
-                File.Copy(f, Path.Combine(Folder, "Attachments", Path.GetFileName(f)))
-            Next
+            FileIO.FileSystem.CopyDirectory(Path.Combine(source, "Attachments"), Path.Combine(Folder, "Attachments"))
         End If
         Dim window = Program.Open(Folder)
         window.Show()
@@ -71,16 +68,32 @@ Public Module Ui
         Throw New ArgumentException(text)
     End Sub
 
+    ''' <summary>Sets the row's columns from pairs of a column and its value.</summary>
+    Public Function Fill(row As Row, ParamArray pairs As Object()) As Row
+        For i = 0 To pairs.Length - 1 Step 2
+            row(pairs(i)) = pairs(i + 1)
+        Next
+        Return row
+    End Function
+
     Public Function Ctl(form As String, name As String) As WinForm.Control
         Return GlobalProperties.Forms(form).Controls(name)
     End Function
 
-    ''' <summary>Types the text into the control and presses Enter.</summary>
-    Public Sub Type(form As String, name As String, text As String)
-        Dim c = Ctl(form, name).BaseControl
-        c.Focus()
-        c.Text = text
-        GetType(WF.Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {New KeyEventArgs(Keys.Enter)})
+    ''' <summary>Types each text into its control and presses Enter; a read-only box takes none.</summary>
+    Public Sub Type(form As String, ParamArray namesAndTexts As String())
+        For i = 0 To namesAndTexts.Length - 1 Step 2
+            Dim c = Ctl(form, namesAndTexts(i)).BaseControl
+            If Not c.Enabled OrElse TryCast(c, TextBoxBase)?.ReadOnly Then Throw New InvalidOperationException(namesAndTexts(i) & " is read-only")
+            c.Focus()
+            If TypeOf c Is DateTimePicker Then
+                CType(c, DateTimePicker).Checked = True
+                CType(c, DateTimePicker).Value = CDate(namesAndTexts(i + 1))
+            Else
+                c.Text = namesAndTexts(i + 1)
+            End If
+            GetType(WF.Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {New KeyEventArgs(Keys.Enter)})
+        Next
     End Sub
 
     ''' <summary>Clicks the form's button of that name.</summary>
@@ -101,24 +114,7 @@ Public Module Ui
     Public Function Says(action As Action, ParamArray answers As String()) As String
         Dim said As String = Nothing, asked = 0
         Dim timer As New WF.Timer() With {.Interval = 50}
-        AddHandler timer.Tick, Sub()
-                                   For Each f In WF.Application.OpenForms.Cast(Of WF.Form)().ToList()
-                                       Dim text = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
-                                       If text IsNot Nothing Then said = text.GetValue(f)
-                                       If f.Name = "InputBox" OrElse f.GetType().Name = "DialogForm" Then
-                                           Dim answer = answers(asked)
-                                           asked += 1
-                                           Dim all = Descendants(f)
-                                           If answer Is Nothing Then
-                                               f.Close()
-                                           Else
-                                               all.First(Function(c) TypeOf c Is WF.TextBox OrElse (TypeOf c Is WF.ComboBox AndAlso CType(c, WF.ComboBox).DropDownStyle = ComboBoxStyle.DropDown)).Text = answer
-                                               CType(all.First(Function(c) c.Text = "确定" OrElse c.Text = "Save"), WF.Button).PerformClick()
-                                           End If
-                                       End If
-                                       If text IsNot Nothing Then f.Close()
-                                   Next
-                               End Sub
+        AddHandler timer.Tick, Sub() Answer(said, asked, answers)
         timer.Start()
         Try
             action()
@@ -127,6 +123,25 @@ Public Module Ui
         End Try
         Return said
     End Function
+
+    Private Sub Answer(ByRef said As String, ByRef asked As Integer, answers As String())
+        For Each f In WF.Application.OpenForms.Cast(Of WF.Form)().ToList()
+            Dim text = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+            If text IsNot Nothing Then said = text.GetValue(f)
+            If f.Name = "InputBox" OrElse f.GetType().Name = "DialogForm" Then
+                Dim answer = answers(asked)
+                asked += 1
+                Dim all = Descendants(f)
+                If answer Is Nothing Then
+                    f.Close()
+                Else
+                    all.First(Function(c) TypeOf c Is WF.TextBox OrElse (TypeOf c Is WF.ComboBox AndAlso CType(c, WF.ComboBox).DropDownStyle = ComboBoxStyle.DropDown)).Text = answer
+                    CType(all.First(Function(c) c.Text = "确定" OrElse c.Text = "Save"), WF.Button).PerformClick()
+                End If
+            End If
+            If text IsNot Nothing Then f.Close()
+        Next
+    End Sub
 
     Private Function Descendants(c As WF.Control) As List(Of WF.Control)
         Dim all As New List(Of WF.Control) From {c}

@@ -317,8 +317,8 @@ Public Module UserCode
                 rowNewData.Item("会员单价") = 0
                 rowNewData.Item("零售单价") = drNewData("零售价格")
                 rowNewData.Item("价格合计") = rowNewData.Item("零售单价") * 1
-                rowNewData.Item("会员价合计") = 0
-                rowNewData.Item("打折后合计") = 0
+                rowNewData.Item("会员价合计") = rowNewData.Item("零售单价") * 1 * rowNewData.Item("商品折扣")
+                rowNewData.Item("打折后合计") = rowNewData.Item("零售单价") * 1 * rowNewData.Item("商品折扣")
             End If
             e.Form.Controls("TextBox13").value = Nothing
             e.Form.Controls("textbox13").Select()
@@ -649,6 +649,7 @@ Public Module UserCode
     End Sub
 
     Public Sub AfterLoad_402fd8cd(ByVal e As Foxtable.FormEventArgs)
+        If Tables("会员信息").Rows.Count > 0 Then Tables("会员信息").Current.Locked = False
         Dim txtOldName, txtNewName, txtMemberJF, txtOldNumber, txtNewNumber As WinForm.TextBox
         txtOldName = e.Form.Controls("TextBox2")
         txtMemberJF = e.Form.Controls("TextBox4")
@@ -917,6 +918,7 @@ Public Module UserCode
     End Sub
 
     Public Sub AfterLoad_6c25b93a(ByVal e As Foxtable.FormEventArgs)
+        If Tables("会员信息").Rows.Count > 0 Then Tables("会员信息").Current.Locked = False
         Dim txtNewName, txtOldNumber, txtNewNumber, txtNewCount As WinForm.TextBox
         Dim txtOldName As WinForm.TextBox
         txtOldName = e.Form.Controls("TextBox2")

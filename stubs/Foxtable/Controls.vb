@@ -39,9 +39,15 @@ Namespace Foxtable.WinForm
             If bound IsNot Nothing AndAlso def.@Bind IsNot Nothing Then
                 Me.bound = bound
                 column = def.@Bind
+                ' The box follows the current row, and a change of that row made by code (its lock too).
                 Dim follow As EventHandler = Sub() ShowBound()
+                Dim followChange As ComponentModel.ListChangedEventHandler = Sub() ShowBound()
                 AddHandler bound.Binding.CurrentItemChanged, follow
-                AddHandler base.Disposed, Sub() RemoveHandler bound.Binding.CurrentItemChanged, follow
+                AddHandler bound.Binding.ListChanged, followChange
+                AddHandler base.Disposed, Sub()
+                                              RemoveHandler bound.Binding.CurrentItemChanged, follow
+                                              RemoveHandler bound.Binding.ListChanged, followChange
+                                          End Sub
                 ShowBound()
             End If
         End Sub

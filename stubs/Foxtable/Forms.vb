@@ -62,10 +62,22 @@ Namespace Foxtable
                 Return shown
             End Get
             Set(value As Table)
+                Dim changed = value IsNot shown
+                If shown IsNot Nothing Then RemoveHandler shown.Binding.ListChanged, AddressOf ListChanged
                 shown = value
+                DataSource = Nothing
                 DataSource = value.Binding
+                AddHandler value.Binding.ListChanged, AddressOf ListChanged
+                If changed Then CurrentColumn = value.DataTable.Base.Columns.Cast(Of DataColumn)().FirstOrDefault(Function(c) Not c.ColumnName.StartsWith("_"))?.ColumnName
             End Set
         End Property
+
+        ''' <summary>The grid follows its table: its columns when the table's data or columns change
+        ''' (the grid makes them only when bound), and DataBindingComplete after every change.</summary>
+        Private Sub ListChanged(sender As Object, e As ComponentModel.ListChangedEventArgs)
+            If e.ListChangedType >= ComponentModel.ListChangedType.PropertyDescriptorAdded Then Table = shown
+            OnDataBindingComplete(New DataGridViewBindingCompleteEventArgs(e.ListChangedType))
+        End Sub
 
         Protected Overrides Sub OnDataBindingComplete(e As DataGridViewBindingCompleteEventArgs)
             For Each c As DataGridViewColumn In Columns
@@ -74,7 +86,8 @@ Namespace Foxtable
             MyBase.OnDataBindingComplete(e)
         End Sub
 
-        ''' <summary>The data column of the current cell, kept while the check column or no cell is current.</summary>
+        ''' <summary>The data column of the current cell, kept while the check column or no cell is current;
+        ''' the first data column until the user picks another, and again when the table changes.</summary>
         Friend CurrentColumn As String
 
         Protected Overrides Sub OnCurrentCellChanged(e As EventArgs)
@@ -87,8 +100,10 @@ Namespace Foxtable
             MyBase.OnEnter(e)
         End Sub
 
+        ''' <summary>The data row of a grid row; Nothing while the grid is removing a row that its list
+        ''' has already dropped (the grid still ends its edit and formats it).</summary>
         Private Function RowAt(index As Integer) As SD.DataRow
-            Return CType(Rows(index).DataBoundItem, DataRowView).Row
+            Return TryCast(Rows(index).DataBoundItem, DataRowView)?.Row
         End Function
 
         Protected Overrides Sub OnCellBeginEdit(e As DataGridViewCellCancelEventArgs)
@@ -103,7 +118,7 @@ Namespace Foxtable
 
         Protected Overrides Sub OnCellEndEdit(e As DataGridViewCellEventArgs)
             MyBase.OnCellEndEdit(e)
-            CType(Rows(e.RowIndex).DataBoundItem, DataRowView).EndEdit()
+            TryCast(Rows(e.RowIndex).DataBoundItem, DataRowView)?.EndEdit()
         End Sub
 
         Protected Overrides Sub OnCellContentClick(e As DataGridViewCellEventArgs)
@@ -155,8 +170,11 @@ Namespace Foxtable
                     grids.Height += 200
                     grids.Controls.Add(control.BaseControl)
                 Else
-                    If Not TypeOf control Is WinForm.Button Then fields.Controls.Add(New Label() With {.Text = If(def.@Bind, def.@Name), .AutoSize = True, .Padding = New Padding(0, 6, 0, 0)})
-                    fields.Controls.Add(control.BaseControl)
+                    ' A box comes with its caption (or bound column, or name), kept on the same line.
+                    Dim field As New FlowLayoutPanel() With {.AutoSize = True, .WrapContents = False, .Margin = Padding.Empty}
+                    If Not TypeOf control Is WinForm.Button Then field.Controls.Add(New Label() With {.Text = If(def.@Caption, If(def.@Bind, def.@Name)), .AutoSize = True, .Padding = New Padding(0, 6, 0, 0)})
+                    field.Controls.Add(control.BaseControl)
+                    fields.Controls.Add(field)
                 End If
             Next
             Window.Controls.Add(fields)

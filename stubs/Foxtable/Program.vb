@@ -25,6 +25,9 @@ Namespace Foxtable
 
         Public Sub Main(args As String())
             Application.EnableVisualStyles()
+            ' As the host does, an error in a handler is shown and the program goes on.
+            Application.SetUnhandledExceptionMode(UnhandledExceptionMode.CatchException)
+            AddHandler Application.ThreadException, Sub(sender, e) MessageBox.Show(e.Exception.Message)
             Application.Run(Open(If(args.Length > 0, args(0), "Project")))
         End Sub
 

@@ -12,6 +12,7 @@ Namespace Foxtable
         Friend ReadOnly Checked As New HashSet(Of SD.DataRow)
         Private filterText As String = ""
         Private filterOn As Boolean = True
+        Private ReadOnly shownAnyway As New List(Of Object)
 
         Friend Sub New(name As String, data As DataTable)
             Me.Name = name
@@ -41,10 +42,21 @@ Namespace Foxtable
             End Get
         End Property
 
+        ''' <summary>Makes a row added by code current; as the host does, it shows even where the
+        ''' filter would hide it (then or after its values change), until the filter is set again.</summary>
         Friend Sub MakeCurrent(row As SD.DataRow)
+            If filterOn AndAlso filterText <> "" Then
+                shownAnyway.Add(row("_Identify"))
+                Refilter()
+            End If
             For i = 0 To Binding.Count - 1
                 If CType(Binding(i), DataRowView).Row Is row Then Binding.Position = i
             Next
+        End Sub
+
+        Private Sub Refilter()
+            Dim anyway = If(shownAnyway.Count = 0, "", " Or [_Identify] In (" & String.Join(",", shownAnyway) & ")")
+            Binding.Filter = If(filterOn AndAlso filterText <> "", "(" & filterText & ")" & anyway, "")
         End Sub
 
         Public Property Filter As String
@@ -54,7 +66,8 @@ Namespace Foxtable
             Set(value As String)
                 filterText = If(value, "")
                 filterOn = True
-                Binding.Filter = filterText
+                shownAnyway.Clear()
+                Refilter()
             End Set
         End Property
 
@@ -73,7 +86,8 @@ Namespace Foxtable
             End Get
             Set(value As Boolean)
                 filterOn = value
-                Binding.Filter = If(value, filterText, "")
+                shownAnyway.Clear()
+                Refilter()
             End Set
         End Property
 
