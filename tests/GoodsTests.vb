@@ -81,6 +81,10 @@ Public Class GoodsTests
                 Click("商品资料", button)
                 Assert.Equal("商品货号不能为空!", Says(Sub() Click(form, "保存")))
                 Assert.Equal("商品货号错误请核对后重新输入!", Says(Sub() Type(form, "TextBox2", "9999")))
+                Dim code = Ctl(form, "TextBox2").BaseControl
+                code.Focus()
+                code.Text = "xyz"
+                Assert.Equal("Cannot find column [xyz].", Says(Sub() code.FindForm().SelectNextControl(code, True, True, True, True)))
                 Type(form, "TextBox2", "1001")
                 Assert.Equal({"品1001", "50"}, {Ctl(form, "TextBox1").Value, Ctl(form, "TextBox3").Value})
                 Assert.Equal(button & "数量不能为空!", Says(Sub() Click(form, "保存")))
@@ -125,10 +129,7 @@ Public Class GoodsTests
     Public Sub StaffAddSaveSearchAndDelete()
         Run(Sub()
                 Start()
-                Dim old = Tables("员工信息").AddNew()
-                old("在职状态") = "在职"
-                old("选择部门") = "销售部"
-                old("选择岗位") = "导购"
+                Fill(Tables("员工信息").AddNew(), "在职状态", "在职", "选择部门", "销售部", "选择岗位", "导购")
                 Ribbon("员工信息")
                 Click("员工信息", "新增")
                 Assert.Equal("姓名不能为空!", Says(Sub() Click("添加员工信息", "保存")))
@@ -160,8 +161,7 @@ Public Class GoodsTests
                 Ribbon("供应商信息")
                 For Each name In {"甲", "乙"}
                     Click("供应商信息", "新增")
-                    Tables("供应商信息").Current("供应商名称") = name
-                    Tables("供应商信息").Current("往来状态") = "正常"
+                    Fill(Tables("供应商信息").Current, "供应商名称", name, "往来状态", "正常")
                     Click("供应商信息", "保存")
                 Next
                 Click("供应商信息", "修改")

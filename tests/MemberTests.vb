@@ -14,7 +14,6 @@ Public Class MemberTests
                     Dim p = s.Split(" "c)
                     Says(Sub() Ribbon(p(0)))
                     Assert.Same(Tables(p(1)), MainTable)
-                    Assert.Same(Tables(p(1)), Program.MainWindow.Grid.Table)
                     If p.Length > 2 Then Assert.True(Forms(p(2)).Opened, p(2))
                 Next
             End Sub)

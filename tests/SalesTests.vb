@@ -119,9 +119,7 @@ Public Class SalesTests
                 Assert.Equal(2, Tables("销售前台_Table1").Rows.Count)
                 Click("销售前台", "取消单据")
                 Assert.Equal(0, Tables("销售前台_Table1").Rows.Count)
-                Dim old = Tables("客户消费单").AddNew()
-                old("会员卡号") = "1001"
-                old("消费日期") = Date.Today.AddDays(-5)
+                Fill(Tables("客户消费单").AddNew(), "会员卡号", "1001", "消费日期", Date.Today.AddDays(-5))
                 For Each s In {"会员卡号 1001 ", "消费单号 1 ", "会员卡号  " & Date.Today.AddDays(-6)}
                     Dim p = s.Split(" "c)
                     Type("销售前台", "ComboBox1", p(0), "TextBox17", p(1))

@@ -14,6 +14,10 @@ Public Class StatsTests
                 Line("乙", #11/21/2026#, 40, 40, 40)
                 Ribbon("日常销售统计")
                 Assert.Same(Tables("日常销售统计"), MainTable)
+                With Program.MainWindow.Grid
+                    .CurrentCell = .Rows(0).Cells("导购员")
+                    Assert.True(.BeginEdit(False))
+                End With
                 Dim got = DataTables("日常销售统计").DataRows.Select(Function(r) String.Join(" ", {"导购员", "年", "月", "价格合计", "会员价合计_占比", "价格合计_同比", "打折后合计_环比"}.Select(Function(c) Convert.ToString(r(c))))).ToArray()
                 Assert.Equal({"乙 2026 11 100 1  ", "甲 2025 11 100 0.391304347826087  ", "甲 2026 10 50 0.173913043478261  ", "甲 2026 11 150 0.434782608695652 0.5 2"}, got)
             End Sub)
@@ -24,21 +28,11 @@ Public Class StatsTests
         Run(Sub()
                 Start()
                 GoodsTests.AddGoods("2001", 50)
-                Dim bill = Tables("客户消费单").AddNew()
-                bill("消费日期") = #12/1/2026 10:00#
-                bill("卡扣金额") = 30
-                bill("实收现金") = 10
+                Dim bill = Fill(Tables("客户消费单").AddNew(), "消费日期", #12/1/2026 10:00#, "卡扣金额", 30, "实收现金", 10)
                 For Each p In {New With {.Day = #12/1/2026 11:00#, .Count = 2}, New With {.Day = #12/2/2026#, .Count = 1}}
-                    Dim row = Tables("客户消费").AddNew()
-                    row("消费单号") = bill("消费单号")
-                    row("商品货号") = "2001"
-                    row("消费日期") = p.Day
-                    row("数量") = p.Count
+                    Fill(Tables("客户消费").AddNew(), "消费单号", bill("消费单号"), "商品货号", "2001", "消费日期", p.Day, "数量", p.Count)
                 Next
-                Dim cash = Tables("客户消费单").AddNew()
-                cash("消费日期") = #12/3/2026#
-                cash("卡扣金额") = 0
-                cash("实收现金") = 20
+                Fill(Tables("客户消费单").AddNew(), "消费日期", #12/3/2026#, "卡扣金额", 0, "实收现金", 20)
                 Ribbon("利润统计")
                 Click("窗口1", "统计")
                 Dim got = DataTables("窗口1_Table1").DataRows.Select(Function(r) String.Join(" ", {"成本额", "销售_卡扣", "销售_现金", "销售_销售额", "利润"}.Select(Function(c) Convert.ToString(r(c))))).ToArray()

@@ -22,7 +22,7 @@ Public Class SystemTests
                 Members()
                 Ribbon("降序")
                 Assert.Equal("23,12,31", Cards())
-                Pick("会员卡号")
+                Pick("余额")
                 For Each s In {"升序 12,23,31", "降序 31,23,12", "撤销排序 31,12,23"}
                     Ribbon(s.Split(" "c)(0))
                     Assert.Equal(s.Split(" "c)(1), Cards())
@@ -33,12 +33,11 @@ Public Class SystemTests
                     Assert.Equal(p(2), Cards())
                     Ribbon("切换筛选")
                     Assert.Equal("31,12,23", Cards())
-                    Ribbon("切换筛选")
-                    Assert.Equal(p(2), Cards())
-                    MainTable.ApplyFilter = False
                 Next
+                Ribbon("切换筛选")
+                Assert.Equal("31", Cards())
+                MainTable.ApplyFilter = False
                 Ribbon("小计模式")
-                Pick("余额")
                 Says(Sub() Ribbon("区间"), "12", "25")
                 Assert.Equal("12,23", Cards())
                 Assert.Contains("余额=35", Program.MainWindow.Subtotals.Text)

@@ -32,9 +32,11 @@ Namespace Foxtable.WinForm
             Name = def.@Name
             BaseControl = base
             base.Name = Name
-            AddHandler base.Enter, Sub() Program.Fire(def, "Enter", New ControlEventArgs(form, Me))
+            ' Mono hands an error raised while it takes the Tab key to no ThreadException handler:
+            ' what runs on entering and leaving a box shows its error itself, and the program goes on.
+            AddHandler base.Enter, Sub() Shown(Sub() Program.Fire(def, "Enter", New ControlEventArgs(form, Me)))
             AddHandler base.KeyDown, Sub(s, e) If e.KeyCode = Keys.Enter Then Commit(form)
-            AddHandler base.Validated, Sub() Commit(form)
+            AddHandler base.Validated, Sub() Shown(Sub() Commit(form))
             committed = State()
             If bound IsNot Nothing AndAlso def.@Bind IsNot Nothing Then
                 Me.bound = bound
@@ -84,6 +86,14 @@ Namespace Foxtable.WinForm
             committed = State()
             WriteBound()
             Program.Fire(Definition, "ValueChanged", New ControlEventArgs(form, Me))
+        End Sub
+
+        Private Shared Sub Shown(action As Action)
+            Try
+                action()
+            Catch ex As Exception
+                MessageBox.Show(ex.Message)
+            End Try
         End Sub
 
         Private Sub ShowBound()

@@ -58,7 +58,8 @@ Namespace Foxtable
 
         Public Property Locked As Boolean
             Get
-                Return Item("_Locked") = True
+                ' A row of a table with no lock column (a statistics table) is not locked.
+                Return Base.Table.Columns.Contains("_Locked") AndAlso Item("_Locked") = True
             End Get
             Set(value As Boolean)
                 Item("_Locked") = value

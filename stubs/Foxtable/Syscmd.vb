@@ -45,10 +45,11 @@ Namespace Foxtable
             If condition IsNot Nothing Then Grid.Table.Filter = "[" & Column & "] " & condition
         End Sub
 
-        Private Shared Function AskLike(prompt As String, pattern As String) As String
+        ''' <summary>Rows whose current column, as text (numbers and dates too), matches the pattern of the value asked.</summary>
+        Private Shared Sub FilterLike(prompt As String, pattern As String)
             Dim value = Ask(prompt)
-            Return If(value Is Nothing, Nothing, "Like '" & String.Format(pattern, value.Replace("'", "''")) & "'")
-        End Function
+            If value IsNot Nothing Then Grid.Table.Filter = "Convert([" & Column & "], 'System.String') Like '" & String.Format(pattern, value.Replace("'", "''")) & "'"
+        End Sub
 
         Public Class Sort
             Public Shared Sub Ascending()
@@ -72,15 +73,15 @@ Namespace Foxtable
             End Sub
 
             Public Shared Sub Contains()
-                FilterBy(AskLike("包含", "*{0}*"))
+                FilterLike("包含", "*{0}*")
             End Sub
 
             Public Shared Sub StartsWith()
-                FilterBy(AskLike("开头", "{0}*"))
+                FilterLike("开头", "{0}*")
             End Sub
 
             Public Shared Sub EndsWith()
-                FilterBy(AskLike("结尾", "*{0}"))
+                FilterLike("结尾", "*{0}")
             End Sub
 
             Public Shared Sub Between()
@@ -96,12 +97,13 @@ Namespace Foxtable
             ''' <summary>Turns the main grid's sort and filter off, and back on.</summary>
             Public Shared Sub ToggleSortAndFilter()
                 Dim t = Grid.Table
-                If saved IsNot Nothing AndAlso saved.Item1 Is t Then
+                ' Back on only while what it turned off is still off: a new sort or filter is turned off instead.
+                If saved IsNot Nothing AndAlso saved.Item1 Is t AndAlso t.Sort = "" AndAlso Not t.ApplyFilter Then
                     t.Sort = saved.Item2
                     t.Filter = saved.Item3
                     saved = Nothing
                 Else
-                    saved = Tuple.Create(t, t.Sort, t.Filter)
+                    saved = Tuple.Create(t, t.Sort, If(t.ApplyFilter, t.Filter, ""))
                     t.Sort = ""
                     t.ApplyFilter = False
                 End If
