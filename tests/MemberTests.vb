@@ -120,7 +120,7 @@ Public Class MemberTests
                 Forms("添加会员信息").Open()
                 Click("添加会员信息", "保存")
                 Click("会员管理", "换卡")
-                Type("会员换卡", "TextBox1", "2001")
+                Type("会员换卡", "TextBox1", "B2001")
                 Click("会员换卡", "保存")
                 Click("会员管理", "有效期")
                 Type("有效期延长", "DateTimePicker1", "2030-05-01")
@@ -130,7 +130,7 @@ Public Class MemberTests
                 Click("有效期延长", "永久")
                 Click("有效期延长", "保存")
                 Start(reopen:=True)
-                Assert.Equal(#1/1/2110#, DataTables("会员信息").Find("会员卡号 = '2001'")("有效期"))
+                Assert.Equal(#1/1/2110#, DataTables("会员信息").Find("会员卡号 = 'B2001'")("有效期"))
 
                 Ribbon("会员管理")
                 Click("会员管理", "改密码")
@@ -186,11 +186,14 @@ Public Class MemberTests
                 Start()
                 Assert.Equal("没有过生日的人", Says(Sub() Ribbon("生日提醒")))
                 AddMember("1001", birthday:=Date.Today.AddDays(3).AddYears(-30))
-                AddMember("1002", birthday:=Date.Today.AddDays(20).AddYears(-30))
+                AddMember("1002", birthday:=Date.Today.AddDays(-1).AddYears(-30))
                 Type("生日提醒", "NumericComboBox1", "7")
                 Click("生日提醒", "Button1")
                 Assert.Equal(1, Tables("生日提醒_Table1").Rows.Count)
                 Assert.Equal("1001", Tables("生日提醒_Table1").Rows(0)("会员卡号"))
+                Type("生日提醒", "NumericComboBox1", "365")
+                Click("生日提醒", "Button1")
+                Assert.Equal(2, Tables("生日提醒_Table1").Rows.Count)
             End Sub)
     End Sub
 End Class

@@ -7,7 +7,7 @@ Public Class SalesTests
 
     Private Shared Sub OpenDesk(Optional card As String = Nothing)
         Start()
-        MemberTests.AddMember("1001")
+        MemberTests.AddMember("K1001")
         GoodsTests.AddGoods("2001", 50)
         Ribbon("销售前台")
         If card IsNot Nothing Then Type("销售前台", "TextBox1", card)
@@ -24,24 +24,28 @@ Public Class SalesTests
                 Assert.Equal({10.0, 0.0}, {line("零售单价"), line("会员单价")})
                 Click("销售前台", "取消单据")
                 Assert.Equal("会员卡号错误请核对后重新输入!", Says(Sub() Type("销售前台", "TextBox1", "9999")))
-                Type("销售前台", "TextBox1", "1391001")
-                Assert.Equal({"1001", "会员1001", "0.9"}, {Desk("TextBox14"), Desk("TextBox2"), Desk("TextBox3")})
+                Type("销售前台", "TextBox1", "139K1001")
+                Assert.Equal({"K1001", "会员K1001", "0.9"}, {Desk("TextBox14"), Desk("TextBox2"), Desk("TextBox3")})
                 Assert.Equal("商品货号错误请核对后重新输入!", Says(Sub() Type("销售前台", "TextBox13", "9999")))
                 Type("销售前台", "TextBox13", "2001")
                 line = Tables("销售前台_Table1").Rows(0)
-                Assert.Equal({10.0, 8.0, "1001", bill}, {line("零售单价"), line("会员单价"), line("会员卡号"), line("消费单号")})
+                Assert.Equal({10.0, 8.0, "K1001", bill}, {line("零售单价"), line("会员单价"), line("会员卡号"), line("消费单号")})
                 Click("销售前台", "添加商品")
                 OnCell("添加商品", "Table1", "OnCellDoubleClick", 0)
                 Assert.False(Forms("添加商品").Opened)
                 Assert.Equal(2, Tables("销售前台_Table1").Rows.Count)
                 line = Tables("销售前台_Table1").Rows(1)
-                Assert.Equal({9.0, 10.0, "1001"}, {line("会员价合计"), line("打折后合计"), line("会员卡号")})
+                Assert.Equal({9.0, 10.0, "K1001"}, {line("会员价合计"), line("打折后合计"), line("会员卡号")})
+                DataTables("会员信息").Find("")("会员卡号") = "K1002"
+                Click("销售前台", "添加商品")
+                Assert.Equal("会员卡号错误请核对后重新输入!", Says(Sub() OnCell("添加商品", "Table1", "OnCellDoubleClick", 0)))
+                Assert.Equal(2, Tables("销售前台_Table1").Rows.Count)
             End Sub)
     End Sub
 
     <Theory>
     <InlineData(Nothing, 30.0, 30.0, 30.0)>
-    <InlineData("1001", 30.0, 27.0, 27.0)>
+    <InlineData("K1001", 30.0, 27.0, 27.0)>
     Public Sub LineTotalsFollowTheQuantityEditedInTheGrid(card As String, price As Double, member As Double, pay As Double)
         Run(Sub()
                 OpenDesk(card)
@@ -60,7 +64,9 @@ Public Class SalesTests
     <Fact>
     Public Sub CheckoutAsAMember()
         Run(Sub()
-                OpenDesk("1001")
+                OpenDesk("K1001")
+                Ribbon("保存")
+                Tables("销售前台_Table1").Current("数量") = 2
                 Dim member = DataTables("会员信息").Find("")
                 member("有效期") = Date.Today.AddDays(-1)
                 Assert.Equal("会员卡有效期已过期!", Says(Sub() Click("销售前台", "结账")))
@@ -70,7 +76,7 @@ Public Class SalesTests
                 member("余额") = 100
                 Dim bill = Tables("客户消费单").Current("消费单号")
                 Click("销售前台", "结账")
-                Assert.Equal({"91", "9"}, {Ctl("结账窗口", "TextBox6").Value, Ctl("结账窗口", "TextBox7").Value})
+                Assert.Equal({"82", "18"}, {Ctl("结账窗口", "TextBox6").Value, Ctl("结账窗口", "TextBox7").Value})
                 Type("结账窗口", "TextBox8", "000")
                 Assert.Equal("密码错误请核对后重新输入!", Says(Sub() Click("结账窗口", "确认")))
                 Type("结账窗口", "TextBox8", "111")
@@ -79,9 +85,9 @@ Public Class SalesTests
                 Assert.NotEqual(CStr(bill), Desk("TextBox15"))
                 Start(reopen:=True)
                 Dim paid = DataTables("客户消费单").Find("消费单号 = " & bill)
-                Assert.Equal({True, User.Name, "1001", 9.0}, {paid("是否结账"), paid("收银员"), paid("会员卡号"), paid("卡扣金额")})
-                Assert.Equal({91.0, 49.0}, {DataTables("会员信息").Find("")("余额"), DataTables("商品资料").Find("")("库存数量")})
-                Assert.Equal(1.7, DataTables("员工工资").Find("")("提成"), 6)
+                Assert.Equal({True, User.Name, "K1001", 18.0}, {paid("是否结账"), paid("收银员"), paid("会员卡号"), paid("卡扣金额")})
+                Assert.Equal({82.0, 48.0}, {DataTables("会员信息").Find("")("余额"), DataTables("商品资料").Find("")("库存数量")})
+                Assert.Equal(1.7, DataTables("员工工资").Find("", "_Identify Desc")("提成"), 6)
             End Sub)
     End Sub
 

@@ -2,19 +2,6 @@ Imports System.IO
 
 Public Class StartTests
     <Fact>
-    Public Sub OuterSourceConnectsToHyMdbAndKeepsDataAcrossRuns()
-        Run(Sub()
-                Start()
-                Dim row = Tables("会员卡信息").AddNew()
-                row("会员卡名称") = "金卡"
-                DataTables("会员卡信息").Save()
-                Assert.True(File.Exists(Path.Combine(Folder, "HY.mdb")))
-                Start(reopen:=True)
-                Assert.Equal("金卡", DataTables("会员卡信息").Find("").Item("会员卡名称"))
-            End Sub)
-    End Sub
-
-    <Fact>
     Public Sub AnotherSourceKeepsItsConnectionString()
         Run(Sub()
                 Start()

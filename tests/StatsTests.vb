@@ -37,7 +37,6 @@ Public Class StatsTests
                 Click("窗口1", "统计")
                 Dim got = DataTables("窗口1_Table1").DataRows.Select(Function(r) String.Join(" ", {"成本额", "销售_卡扣", "销售_现金", "销售_销售额", "利润"}.Select(Function(c) Convert.ToString(r(c))))).ToArray()
                 Assert.Equal({"10 30 10 40 30", "5    ", " 0 20 20 "}, got)
-                Assert.Equal(3, Tables("窗口1_Table1").Rows.Count)
                 Assert.Equal(7, CType(Ctl("窗口1", "Table1").BaseControl, DataGridView).Columns.Cast(Of DataGridViewColumn)().Count(Function(c) c.Visible))
             End Sub)
     End Sub

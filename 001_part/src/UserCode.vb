@@ -304,7 +304,12 @@ Public Module UserCode
             rowNewData.Item("导购员") = User.Name
             rowNewData.Item("数量") = 1
             If stMemCard IsNot Nothing Then
-                mymember = DataTables("会员信息").Find("会员卡号 = " & stMemCard)
+                mymember = DataTables("会员信息").Find("[会员卡号]  = '" & stMemCard & "'")
+                If mymember Is Nothing Then
+                    rowNewData.Reject()
+                    MessageBox.Show("会员卡号错误请核对后重新输入!")
+                    Exit Sub
+                End If
                 rowNewData.Item("折扣") = mymember("折扣")
                 rowNewData.Item("会员卡号") = mymember("会员卡号")
                 rowNewData.Item("会员单价") = drNewData("会员价格")
@@ -861,7 +866,11 @@ Public Module UserCode
                 If stNumbers IsNot Nothing Then
 
                     Dim drNew As DataRow
-                    drNew = DataTables("会员信息").Find("会员卡号 = " & stNumbers)
+                    drNew = DataTables("会员信息").Find("[会员卡号]  = '" & stNumbers & "'")
+                    If drNew Is Nothing Then
+                        MessageBox.Show("会员卡号错误请核对后重新输入!")
+                        Exit Sub
+                    End If
                     If drNew("有效期") >= Today Then
                         If drNew("余额") >= stMoney Then
                             Forms("结账窗口").Open()
@@ -1429,6 +1438,7 @@ Public Module UserCode
         For Each dr As DataRow In DataTables("会员信息").DataRows
             sgDays = dr("生日")
             sgDays = DateSerial(Date.Today.Year, sgDays.Month, sgDays.Day)
+            If sgDays < Date.Today AndAlso Not dr.IsNull("生日") Then sgDays = sgDays.AddYears(1)
             If Date.Today.AddDays(sgDay) >= sgDays And sgDays >= Date.Today Then
                 intBirthdayNum += 1
                 stSend &= ("," & dr("_Identify"))
@@ -1533,7 +1543,7 @@ Public Module UserCode
         stMemCard = Forms("销售前台").Controls("TextBox14").value
         If stMemCard IsNot Nothing Then
             Dim drMem As DataRow
-            drMem = DataTables("会员信息").Find("会员卡号 = " & stMemCard)
+            drMem = DataTables("会员信息").Find("[会员卡号]  = '" & stMemCard & "'")
             If drMem("余额") >= e.Form.Controls("TextBox4").value Then
                 e.Form.Controls("TextBox6").value = drMem("余额") - e.Form.Controls("TextBox4").value
                 e.Form.Controls("TextBox7").value = e.Form.Controls("TextBox4").value
@@ -1655,7 +1665,11 @@ Public Module UserCode
         Dim drNewData As DataRow
         Dim stCardNumber As String
         stCardNumber = e.Form.Controls("TextBox1").value
-        drNewData = DataTables("会员信息").Find("会员卡号 = " & stCardNumber)
+        drNewData = DataTables("会员信息").Find("[会员卡号]  = '" & stCardNumber & "'")
+        If drNewData Is Nothing Then
+            MessageBox.Show("会员卡号错误请核对后重新输入!")
+            Exit Sub
+        End If
         If drNewData("确认密码") = e.Form.Controls("TextBox2").value Then
             drNewData("消费密码") = e.Form.Controls("TextBox3").value
             drNewData("确认密码") = e.Form.Controls("TextBox4").value

@@ -60,23 +60,25 @@ Public Module UserCode
         ' Single quotes are doubled so a 货号 containing one still matches as text.
         product = Foxtable.GlobalProperties.DataTables("商品资料").Find("商品货号 = '" & Replace(haohao, "'", "''") & "'")   '查找一个货号
 
-        ' Each run subtracts the line quantity from stock, e.g. 50 - 3 leaves 47.
-        product.Item("库存数量") = product.Item("库存数量") - dr.Item("数量")
+        ' Each run takes from stock, and pays commission on, what the line quantity adds since its
+        ' last save (all of it for a new line): 50 - 3 leaves 47, and a saved 3 changed to 5 leaves 45.
+        Dim sl As Double = dr.Item("数量") - dr.Original("数量")
+        product.Item("库存数量") = product.Item("库存数量") - sl
 
         Dim yy As String
 
         yy = dr.Item("导购员")
-        If yy IsNot Nothing Then
+        If yy IsNot Nothing AndAlso sl <> 0 Then
 
             '添加一行工资并赋值
             Dim row As Foxtable.Row = Foxtable.GlobalProperties.Tables("员工工资").Rows.AddNew(1)
             row.Item("姓名") = dr.Item("导购员")
             row.Item("日期") = Date.Today  '日期即当天
             If e.DataRow.IsNull("会员卡号") = True Then  '非会员时：提成=零售价格 * 数量 * 提成比率
-                row.Item("提成") = product.Item("零售价格") * dr.Item("数量") * product.Item("提成比率")
+                row.Item("提成") = product.Item("零售价格") * sl * product.Item("提成比率")
             Else                                        '是会员时：提成=会员价格 * 数量 * 提成比率 + 零售价格 * 数量 * 折扣 * 提成比率
                 ' Member commission adds a member-price part and a discounted retail part.
-                row.Item("提成") = product.Item("会员价格") * dr.Item("数量") * product.Item("提成比率") + product.Item("零售价格") * dr.Item("数量") * dr.Item("折扣") * product.Item("提成比率")
+                row.Item("提成") = product.Item("会员价格") * sl * product.Item("提成比率") + product.Item("零售价格") * sl * dr.Item("折扣") * product.Item("提成比率")
             End If
         End If
 

@@ -25,6 +25,12 @@ Public Module UserCode
                 ' Single quotes in the card number are doubled so they can't end the filter's
                 ' quoted literal early.
                 row3 = GlobalProperties.DataTables("会员信息").Find("[会员卡号]  = '" & hyxx.Replace("'", "''") & "'", "", 0)
+                If row3 Is Nothing Then
+                    row2.Reject()
+                    MessageBox.Show("会员卡号错误请核对后重新输入!")
+                    GlobalProperties.Forms("添加商品").Close()
+                    Exit Sub
+                End If
                 row2("折扣") = row3("折扣")
                 row2("会员卡号") = row3("会员卡号")
                 row2("会员单价") = row1("会员价格")

@@ -47,6 +47,15 @@ Namespace Foxtable
         Public Function IsNull(col As String) As Boolean
             Return Base.IsNull(col)
         End Function
+
+        ''' <summary>The value as last saved or loaded; Nothing for a row not saved yet.</summary>
+        Public ReadOnly Property Original(col As String) As Object
+            Get
+                If Not Base.HasVersion(DataRowVersion.Original) Then Return Nothing
+                Dim value = Base(col, DataRowVersion.Original)
+                Return If(value Is DBNull.Value, Nothing, value)
+            End Get
+        End Property
     End Class
 
     Public Class Row
