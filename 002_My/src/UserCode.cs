@@ -25,13 +25,13 @@ public sealed class UserCode
 		// The main table is set before opening the stock alert screen, so that screen works
 		// against the goods table.
 		GlobalProperties.MainTable = GlobalProperties.Tables["商品资料"];
-		GlobalProperties.Forms["库存提醒"].Open(int.MaxValue, int.MaxValue);
+		GlobalProperties.Forms["库存提醒"].Open();
 	}
 
 	public static void Click_0e269924(RibbonButtonEventArgs e)
 	{
 		GlobalProperties.Tables["会员充值"].AddNew()["充值日期"] = DateAndTime.Today;
-		GlobalProperties.Forms["积分兑换"].Open(int.MaxValue, int.MaxValue);
+		GlobalProperties.Forms["积分兑换"].Open();
 	}
 
 	public static void Click_0f7195f5(RibbonButtonEventArgs e)
@@ -46,29 +46,27 @@ public sealed class UserCode
 
 	public static void Click_119b2cee(RibbonButtonEventArgs e)
 	{
-		GlobalProperties.Forms["窗口1"].Open(int.MaxValue, int.MaxValue);
+		GlobalProperties.Forms["窗口1"].Open();
 	}
 
 	public static void Click_1a9ad8c2(RibbonButtonEventArgs e)
 	{
 		// The date and time parts are read separately, from Today and then Now. The suggested name
 		// is an eight-digit date, a dash, a six-digit time, then ".mdb".
-		DateTime dateTime = DateTime.Today;
-		string text = Strings.Format(dateTime, "yyyyMMdd");
-		dateTime = DateTime.Now;
-		string text2 = Strings.Format(dateTime, "HHmmss");
+		string date = Strings.Format(DateTime.Today, "yyyyMMdd");
+		string time = Strings.Format(DateTime.Now, "HHmmss");
 		SaveFileDialog saveFileDialog = new SaveFileDialog();
 		saveFileDialog.Filter = "Access文件|*.mdb";
 		// The backup source is always HY.mdb in the project folder, whatever the open tables are.
 		string path = GlobalProperties.ProjectPath + "HY.mdb";
-		string text3 = saveFileDialog.FileName = "\\" + text + "-" + text2 + ".mdb";
+		saveFileDialog.FileName = "\\" + date + "-" + time + ".mdb";
 		// Nothing is copied unless the user confirms the dialog; cancelling leaves no file behind.
 		if (saveFileDialog.ShowDialog() == DialogResult.OK)
 		{
-			text3 = saveFileDialog.FileName;
+			string fileName = saveFileDialog.FileName;
 			// Passing true overwrites an existing file of the chosen name without asking.
-			GlobalProperties.FileSys.CopyFile(path, text3, true);
-			MessageBox.Show("备份数据保存成功!" + text3);
+			GlobalProperties.FileSys.CopyFile(path, fileName, true);
+			MessageBox.Show("备份数据保存成功!" + fileName);
 		}
 	}
 
@@ -82,7 +80,7 @@ public sealed class UserCode
 		// The member table is made current first, so the member screen and ribbon sort/filter
 		// commands act on it.
 		GlobalProperties.MainTable = GlobalProperties.Tables["会员信息"];
-		GlobalProperties.Forms["会员管理"].Open(int.MaxValue, int.MaxValue);
+		GlobalProperties.Forms["会员管理"].Open();
 	}
 
 	public static void Click_2a1d37ad(RibbonButtonEventArgs e)
@@ -107,7 +105,7 @@ public sealed class UserCode
 
 	public static void Click_3bb7da6e(RibbonButtonEventArgs e)
 	{
-		GlobalProperties.Forms["系统注册"].Open(int.MaxValue, int.MaxValue);
+		GlobalProperties.Forms["系统注册"].Open();
 	}
 
 	public static void Click_3ccbe6c9(RibbonButtonEventArgs e)
@@ -118,7 +116,7 @@ public sealed class UserCode
 	public static void Click_3e721024(RibbonButtonEventArgs e)
 	{
 		GlobalProperties.MainTable = GlobalProperties.Tables["商品资料"];
-		GlobalProperties.Forms["商品资料"].Open(int.MaxValue, int.MaxValue);
+		GlobalProperties.Forms["商品资料"].Open();
 	}
 
 	public static void Click_45572a2c(RibbonButtonEventArgs e)
@@ -139,7 +137,7 @@ public sealed class UserCode
 	public static void Click_4deba24d(RibbonButtonEventArgs e)
 	{
 		GlobalProperties.MainTable = GlobalProperties.Tables["会员卡信息"];
-		GlobalProperties.Forms["会员卡信息"].Open(int.MaxValue, int.MaxValue);
+		GlobalProperties.Forms["会员卡信息"].Open();
 	}
 
 	public static void Click_50833733(RibbonButtonEventArgs e)
@@ -218,7 +216,7 @@ public sealed class UserCode
 	{
 		// The sales front desk writes to 客户消费, so that table is selected before the form opens.
 		GlobalProperties.MainTable = GlobalProperties.Tables["客户消费"];
-		GlobalProperties.Forms["销售前台"].Open(int.MaxValue, int.MaxValue);
+		GlobalProperties.Forms["销售前台"].Open();
 	}
 
 	public static void Click_9b109405(RibbonButtonEventArgs e)
@@ -234,7 +232,7 @@ public sealed class UserCode
 	public static void Click_a9aeddb0(RibbonButtonEventArgs e)
 	{
 		GlobalProperties.MainTable = GlobalProperties.Tables["员工信息"];
-		GlobalProperties.Forms["员工信息"].Open(int.MaxValue, int.MaxValue);
+		GlobalProperties.Forms["员工信息"].Open();
 	}
 
 	public static void Click_b43b93df(RibbonButtonEventArgs e)
@@ -250,7 +248,7 @@ public sealed class UserCode
 		// The top-up date is prefilled with today's date, without a time part; the user can still
 		// change it in the form.
 		row["充值日期"] = DateAndTime.Today;
-		GlobalProperties.Forms["会员充值"].Open(int.MaxValue, int.MaxValue);
+		GlobalProperties.Forms["会员充值"].Open();
 	}
 
 	public static void Click_c2fb6a94(RibbonButtonEventArgs e)
@@ -266,7 +264,7 @@ public sealed class UserCode
 	public static void Click_d1716179(RibbonButtonEventArgs e)
 	{
 		GlobalProperties.MainTable = GlobalProperties.Tables["供应商信息"];
-		GlobalProperties.Forms["供应商信息"].Open(int.MaxValue, int.MaxValue);
+		GlobalProperties.Forms["供应商信息"].Open();
 	}
 
 	public static void Click_db79d034(RibbonButtonEventArgs e)
@@ -279,7 +277,7 @@ public sealed class UserCode
 		// Birthday reminders reuse the member table, so it is selected as main table before the
 		// form opens.
 		GlobalProperties.MainTable = GlobalProperties.Tables["会员信息"];
-		GlobalProperties.Forms["生日提醒"].Open(int.MaxValue, int.MaxValue);
+		GlobalProperties.Forms["生日提醒"].Open();
 	}
 
 	public static void Click_de1ed4ad(RibbonButtonEventArgs e)
