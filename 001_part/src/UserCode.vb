@@ -240,7 +240,7 @@ Public Module UserCode
     End Sub
 
     Public Sub Click_23ba47ae(ByVal e As Foxtable.ControlEventArgs)
-        Dim drNewDate As DataRow
+        Dim drNewData As DataRow
         Dim rowRecharge As Row
         Dim stCarid As String
         Dim sgAdd As Single
@@ -251,13 +251,13 @@ Public Module UserCode
         sgAdd = e.Form.Controls("NumericComboBox1").value
         rowRecharge = Tables("会员充值").Current
         stCarid = e.Form.Controls("TextBox1").value
-        drNewDate = DataTables("会员信息").Find("[会员卡号]  = '" & stCarid & "'")
+        drNewData = DataTables("会员信息").Find("[会员卡号]  = '" & stCarid & "'")
         e.Form.Controls("NumericComboBox1").value = sgAdd
         rowRecharge.Item("充值金额") = sgAdd
         rowRecharge.Item("实收金额") = e.Form.Controls("NumericComboBox4").value
         rowRecharge.Item("增加积分") = e.Form.Controls("NumericComboBox2").value
-        drNewDate("余额") = sgAdd + e.Form.Controls("TextBox6").value
-        drNewDate("积分") = e.Form.Controls("NumericComboBox2").value + e.Form.Controls("TextBox5").value
+        drNewData("余额") = sgAdd + e.Form.Controls("TextBox6").value
+        drNewData("积分") = e.Form.Controls("NumericComboBox2").value + e.Form.Controls("TextBox5").value
         Forms("会员充值").Close()
     End Sub
 
@@ -625,9 +625,9 @@ Public Module UserCode
             worksheet.PrintPreview()
             excel.Quit()
             '--------------------------------------------------------------------------------------------
-            Dim row1Copy As Foxtable.Row = Tables("客户消费单").Rows.AddNew(1)
+            rownew = Tables("客户消费单").Rows.AddNew(1)
             '----------------------------------
-            Forms("销售前台").Controls("TextBox15").value = row1Copy.Item("消费单号")
+            Forms("销售前台").Controls("TextBox15").value = rownew.Item("消费单号")
 
             If Forms("销售前台").Controls("TextBox15").Value IsNot Nothing Then
                 Dim stFilter As String
@@ -1056,9 +1056,9 @@ Public Module UserCode
     End Sub
 
     Public Sub AfterLoad_8c2cfed3(ByVal e As Foxtable.FormEventArgs)
-        Dim txtNewID As WinForm.Button
-        txtNewID = e.Form.Controls("Button1")
-        txtNewID.PerformClick()
+        Dim btnSearch As WinForm.Button
+        btnSearch = e.Form.Controls("Button1")
+        btnSearch.PerformClick()
     End Sub
 
     Public Sub Click_8c7728ad(ByVal e As Foxtable.ControlEventArgs)
@@ -1432,17 +1432,17 @@ Public Module UserCode
     Public Sub Click_d5802ce9(ByVal e As Foxtable.ControlEventArgs)
         Dim intBirthdayNum As Integer
         Dim stSend As String
-        Dim stBirthdayDay As String
-        Dim sgDay As Integer = e.Form.Controls("NumericComboBox1").value
-        Dim sgDays As Date
+        Dim stBirthdayNames As String
+        Dim intDays As Integer = e.Form.Controls("NumericComboBox1").value
+        Dim dtBirthday As Date
         For Each dr As DataRow In DataTables("会员信息").DataRows
-            sgDays = dr("生日")
-            sgDays = DateSerial(Date.Today.Year, sgDays.Month, sgDays.Day)
-            If sgDays < Date.Today AndAlso Not dr.IsNull("生日") Then sgDays = sgDays.AddYears(1)
-            If Date.Today.AddDays(sgDay) >= sgDays And sgDays >= Date.Today Then
+            dtBirthday = dr("生日")
+            dtBirthday = DateSerial(Date.Today.Year, dtBirthday.Month, dtBirthday.Day)
+            If dtBirthday < Date.Today AndAlso Not dr.IsNull("生日") Then dtBirthday = dtBirthday.AddYears(1)
+            If Date.Today.AddDays(intDays) >= dtBirthday And dtBirthday >= Date.Today Then
                 intBirthdayNum += 1
                 stSend &= ("," & dr("_Identify"))
-                stBirthdayDay &= ("," & dr("姓名"))
+                stBirthdayNames &= ("," & dr("姓名"))
             End If
         Next
         If intBirthdayNum > 0 Then
@@ -1556,20 +1556,20 @@ Public Module UserCode
             e.Form.Controls("TextBox7").value = 0
         End If
         e.Form.Controls("textbox8").Select()
-        Dim txtzhuang As WinForm.TextBox = e.Form.Controls("TextBox1")
-        txtzhuang.ReadOnly = BooleanEnum.True
-        Dim txtnu As WinForm.TextBox = e.Form.Controls("TextBox2")
-        txtnu.ReadOnly = BooleanEnum.True
-        Dim txtpan As WinForm.TextBox = e.Form.Controls("TextBox3")
-        txtpan.ReadOnly = BooleanEnum.True
-        Dim txtma As WinForm.TextBox = e.Form.Controls("TextBox7")
-        txtma.ReadOnly = BooleanEnum.True
+        Dim txtTotal As WinForm.TextBox = e.Form.Controls("TextBox1")
+        txtTotal.ReadOnly = BooleanEnum.True
+        Dim txtDiscountTotal As WinForm.TextBox = e.Form.Controls("TextBox2")
+        txtDiscountTotal.ReadOnly = BooleanEnum.True
+        Dim txtMemberTotal As WinForm.TextBox = e.Form.Controls("TextBox3")
+        txtMemberTotal.ReadOnly = BooleanEnum.True
+        Dim txtCardPay As WinForm.TextBox = e.Form.Controls("TextBox7")
+        txtCardPay.ReadOnly = BooleanEnum.True
         Dim txtmpay As WinForm.TextBox = e.Form.Controls("TextBox4")
         txtmpay.ReadOnly = BooleanEnum.True
-        Dim txtmpay11 As WinForm.TextBox = e.Form.Controls("TextBox5")
-        txtmpay11.ReadOnly = BooleanEnum.True
-        Dim txtmpay22 As WinForm.TextBox = e.Form.Controls("TextBox6")
-        txtmpay22.ReadOnly = BooleanEnum.True
+        Dim txtCash As WinForm.TextBox = e.Form.Controls("TextBox5")
+        txtCash.ReadOnly = BooleanEnum.True
+        Dim txtBalance As WinForm.TextBox = e.Form.Controls("TextBox6")
+        txtBalance.ReadOnly = BooleanEnum.True
         '----------------------------------
     End Sub
 
@@ -1597,8 +1597,8 @@ Public Module UserCode
     Public Sub Click_f6865251(ByVal e As Foxtable.ControlEventArgs)
         Dim stBill As String
         stBill = e.Form.Controls("TextBox15").value
-        Dim txtzhuang As WinForm.TextBox = e.Form.Controls("TextBox1")
-        txtzhuang.ReadOnly = BooleanEnum.False
+        Dim txtSale As WinForm.TextBox = e.Form.Controls("TextBox1")
+        txtSale.ReadOnly = BooleanEnum.False
         Dim drNewData As DataRow
         drNewData = DataTables("客户消费").Find("消费单号 = " & stBill)
         If drNewData IsNot Nothing Then
