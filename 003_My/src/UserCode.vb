@@ -55,10 +55,10 @@ Public Module UserCode
     Public Sub BeforeSaveDataRow(e As Foxtable.DataRowEventArgs)
         Dim dr As Foxtable.DataRow = e.DataRow '当前数据行
         Dim product As Foxtable.DataRow
-        Dim haohao As String
-        haohao = dr.Item("商品货号")
+        Dim huohao As String
+        huohao = dr.Item("商品货号")
         ' Single quotes are doubled so a 货号 containing one still matches as text.
-        product = Foxtable.GlobalProperties.DataTables("商品资料").Find("商品货号 = '" & Replace(haohao, "'", "''") & "'")   '查找一个货号
+        product = Foxtable.GlobalProperties.DataTables("商品资料").Find("商品货号 = '" & Replace(huohao, "'", "''") & "'")   '查找一个货号
 
         ' Each run takes from stock, and pays commission on, what the line quantity adds since its
         ' last save (all of it for a new line): 50 - 3 leaves 47, and a saved 3 changed to 5 leaves 45.

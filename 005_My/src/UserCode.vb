@@ -3,14 +3,14 @@ Imports Foxtable
 Public Module UserCode
 
     Public Sub DoubleClick(ByVal e As RowColEventArgs)
-        Dim hyxx, spxq As String
+        Dim hyxx As String
         hyxx = GlobalProperties.Forms("销售前台").Controls("TextBox14").value
         Dim row1, row2 As Row
 
         row1 = GlobalProperties.Tables("添加商品_Table1").Current
         If row1 IsNot Nothing Then
-            Dim text As WinForm.TextBox = GlobalProperties.Forms("销售前台").Controls("TextBox1")
-            text.ReadOnly = Foxtable.BooleanEnum.True
+            Dim txtSale As WinForm.TextBox = GlobalProperties.Forms("销售前台").Controls("TextBox1")
+            txtSale.ReadOnly = Foxtable.BooleanEnum.True
             row2 = GlobalProperties.Tables("客户消费").Rows.AddNew(1)
             row2("消费单号") = GlobalProperties.Forms("销售前台").Controls("TextBox15").value
             row2("商品货号") = row1("商品货号")
