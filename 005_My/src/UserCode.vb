@@ -24,7 +24,7 @@ Public Module UserCode
                 Dim row3 As Foxtable.DataRow
                 ' Single quotes in the card number are doubled so they can't end the filter's
                 ' quoted literal early.
-                row3 = GlobalProperties.DataTables("会员信息").Find("[会员卡号]  = '" & hyxx.Replace("'", "''") & "'", "", 0)
+                row3 = GlobalProperties.DataTables("会员信息").Find("[会员卡号]  = '" & hyxx.Replace("'", "''") & "'")
                 If row3 Is Nothing Then
                     row2.Reject()
                     MessageBox.Show("会员卡号错误请核对后重新输入!")
