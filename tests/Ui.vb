@@ -40,7 +40,7 @@ Public Module Ui
     End Sub
 
     ''' <summary>Copies the project to a new folder (or reopens the given one) and opens it.</summary>
-    Public Function Start(Optional reopen As Boolean = False) As MainWindow
+    Public Sub Start(Optional reopen As Boolean = False)
         If Not reopen Then
             Folder = Path.Combine(Path.GetTempPath(), "fx" & Guid.NewGuid().ToString("N"))
             Directory.CreateDirectory(Folder)
@@ -48,11 +48,9 @@ Public Module Ui
             File.Copy(Path.Combine(source, "Project.xml"), Path.Combine(Folder, "Project.xml"))
             FileIO.FileSystem.CopyDirectory(Path.Combine(source, "Attachments"), Path.Combine(Folder, "Attachments"))
         End If
-        Dim window = Program.Open(Folder)
-        window.Show()
+        Program.Open(Folder).Show()
         WF.Application.DoEvents()
-        Return window
-    End Function
+    End Sub
 
     ''' <summary>Clicks a ribbon button, its tab selected first.</summary>
     Public Sub Ribbon(text As String)
