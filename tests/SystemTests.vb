@@ -59,10 +59,14 @@ Public Class SystemTests
                 Ribbon("初始化")
                 Assert.Equal("31,12,23", Cards())
                 MemberTests.AddMember("44")
+                GoodsTests.AddGoods("2001", 5)
+                Ribbon("销售前台")
+                Type("销售前台", "TextBox13", "2001")
                 Ribbon("退出")
                 Assert.False(Program.MainWindow.Visible)
                 Start(reopen:=True)
                 Assert.Equal("31,12,23,44", Cards())
+                Assert.Equal(4.0, DataTables("商品资料").Find("")("库存数量"))
             End Sub)
     End Sub
 

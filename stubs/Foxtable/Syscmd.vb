@@ -117,10 +117,15 @@ Namespace Foxtable
         End Class
 
         Public Class Project
+            ''' <summary>Saves every stored table, again while one holds changes: a table's BeforeSaveDataRow
+            ''' may change a table saved before it.</summary>
             Public Shared Sub Save()
-                For Each t In Program.DataTables.Values.Where(Function(d) d.Store IsNot Nothing).ToList()
-                    t.Save()
-                Next
+                Dim stored = Program.DataTables.Values.Where(Function(d) d.Store IsNot Nothing).ToList()
+                Do
+                    For Each t In stored
+                        t.Save()
+                    Next
+                Loop While stored.Any(Function(d) d.Base.Rows.Cast(Of System.Data.DataRow)().Any(Function(r) r.RowState <> System.Data.DataRowState.Unchanged))
             End Sub
 
             Public Shared Sub [Exit]()
