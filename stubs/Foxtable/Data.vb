@@ -149,8 +149,13 @@ Namespace Foxtable
         End Function
 
         Public Sub Save()
-            SaveRows(Base.Select("", "", DataViewRowState.Added Or DataViewRowState.ModifiedCurrent Or DataViewRowState.Deleted))
+            SaveRows(Changed())
         End Sub
+
+        ''' <summary>The rows added, changed or deleted since the last save.</summary>
+        Friend Function Changed() As SD.DataRow()
+            Return Base.Select("", "", DataViewRowState.Added Or DataViewRowState.ModifiedCurrent Or DataViewRowState.Deleted)
+        End Function
 
         ''' <summary>Raises BeforeSaveDataRow for each added or changed row, then writes the rows to the store.</summary>
         Friend Sub SaveRows(rows As IList(Of SD.DataRow))

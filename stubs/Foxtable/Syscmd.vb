@@ -125,7 +125,7 @@ Namespace Foxtable
                     For Each t In stored
                         t.Save()
                     Next
-                Loop While stored.Any(Function(d) d.Base.Rows.Cast(Of System.Data.DataRow)().Any(Function(r) r.RowState <> System.Data.DataRowState.Unchanged))
+                Loop While stored.Any(Function(d) d.Changed().Any())
             End Sub
 
             Public Shared Sub [Exit]()
